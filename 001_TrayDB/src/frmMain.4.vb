@@ -66,6 +66,7 @@ Partial Public Class frmMain
         Else
             GetRegInfo()
         End If
+        SelectConnectString()
         If Me.lstQueries.Items.Count = 0 Then
             Me.lstQueries.SelectedIndex = -1
         Else

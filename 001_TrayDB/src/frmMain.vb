@@ -123,7 +123,6 @@ Partial Public Class frmMain
     Private sKeyPress As String
 
     Private sBackupQueriesPath As String
-    Private bCancelflag As Boolean
 
     ''' <summary>
     ''' The constructor builds the form and then enforces the single-instance rule. It either

@@ -286,6 +286,54 @@ Public Class frmDataGrid
     End Sub
 
     ''' <summary>
+    ''' Builds one column style per selected field, in field order, from the grid settings, and
+    ''' binds the grid to the primary table. Column lists hold 1-based column numbers.
+    ''' </summary>
+    Private Sub SetupGrid()
+        Dim nLookup As Int32 = 0
+        TblStyle.MappingName = sPrimaryTable
+        For n As Int32 = 0 To sFieldValues.GetLength(0) - 1
+            If bArrayItemHit((n + 1).ToString, sImageFields) Then
+                PictureColumn = New DataGridPictureColumn
+                PictureColumn.MappingName = sField(n)
+                PictureColumn.HeaderText = sColumnNames(n)
+                PictureColumn.Width = nColumnWidth(n)
+                PictureColumn.PicturesPath = sImagePath
+                TblStyle.GridColumnStyles.Add(PictureColumn)
+            ElseIf bLkUpFields IsNot Nothing AndAlso bLkUpFields(n) Then
+                ' A lookup column offers the values of its lookup table's key field.
+                Column(nLookup) = New DataGridTextBoxColumn
+                Column(nLookup).MappingName = sField(n)
+                Column(nLookup).HeaderText = sColumnNames(n)
+                Column(nLookup).Width = nColumnWidth(n)
+                Column(nLookup).NullText = String.Empty
+                Dim acValues As New AutoCompleteStringCollection
+                For Each dr As DataRow In ds.Tables(sLTB(nLookup)).Rows
+                    acValues.Add(dr(sLkF(nLookup)).ToString)
+                Next
+                Column(nLookup).TextBox.AutoCompleteCustomSource = acValues
+                Column(nLookup).TextBox.AutoCompleteSource = AutoCompleteSource.CustomSource
+                Column(nLookup).TextBox.AutoCompleteMode = AutoCompleteMode.SuggestAppend
+                TblStyle.GridColumnStyles.Add(Column(nLookup))
+                nLookup += 1
+            Else
+                FormattedColumn(TblStyle, sField(n), sColumnNames(n), nColumnWidth(n), n)
+                Dim txtCell As TextBox = CType(TblStyle.GridColumnStyles(n), DataGridTextBoxColumn).TextBox
+                If bArrayItemHit((n + 1).ToString, sMemoFields) Then
+                    txtCell.Multiline = True
+                    txtCell.ScrollBars = ScrollBars.Vertical
+                End If
+                If bArrayItemHit((n + 1).ToString, sAutoCompleteFields) Then FormManager1.SetNamespace(txtCell, sPrimaryTable & "." & sField(n))
+            End If
+            If mnuHideSortField.Checked And sField(n) = sSortField Then TblStyle.GridColumnStyles(n).Width = 0
+        Next
+        If nGridRowHeight > 0 Then TblStyle.PreferredRowHeight = nGridRowHeight
+        Datagrid1.TableStyles.Clear()
+        Datagrid1.TableStyles.Add(TblStyle)
+        Datagrid1.SetDataBinding(ds, sPrimaryTable)
+    End Sub
+
+    ''' <summary>
     ''' Exact, case-sensitive match. Column lists hold 1-based column numbers as text, so callers
     ''' pass (n + 1).ToString. A Nothing array gives False.
     ''' </summary>

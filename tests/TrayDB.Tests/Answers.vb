@@ -1,0 +1,60 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers the modal windows the program opens while a test drives it, in order: a DialogResult
+''' presses that button, a String is typed into the window's first text box and confirmed, and with
+''' no reply left a message box takes its first button and any other window is closed. Each window
+''' is recorded as "caption: text".
+''' </summary>
+Public Class Answers
+    Implements IDisposable
+
+    Public ReadOnly Seen As New List(Of String)
+    Public Handler As Func(Of Form, Boolean)
+    Private ReadOnly replies As Queue(Of Object)
+    Private ReadOnly handled As New HashSet(Of Form)
+    Private ReadOnly tmr As New Timer With {.Interval = 50}
+
+    Public Sub New(ParamArray answers() As Object)
+        replies = New Queue(Of Object)(answers)
+        AddHandler tmr.Tick, AddressOf Answer
+        tmr.Start()
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+            If Not f.Modal OrElse handled.Contains(f) Then Continue For
+            handled.Add(f)
+            Dim fldText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Seen.Add(f.Text & ": " & If(fldText Is Nothing, "", CStr(fldText.GetValue(f))))
+            If Handler IsNot Nothing AndAlso Handler(f) Then Continue For
+            Dim reply As Object = If(replies.Count > 0, replies.Dequeue, Nothing)
+            If TypeOf reply Is String Then
+                FirstTextBox(f).Text = CStr(reply)
+                f.DialogResult = DialogResult.OK
+            ElseIf reply IsNot Nothing Then
+                f.DialogResult = CType(reply, DialogResult)
+            ElseIf fldText IsNot Nothing Then
+                Dim buttons As MessageBoxButtons = CType(f.GetType.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
+                f.DialogResult = If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK)
+            Else
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    Public Shared Function FirstTextBox(ByVal ctl As Control) As TextBox
+        For Each c As Control In ctl.Controls
+            If TypeOf c Is TextBox Then Return CType(c, TextBox)
+            Dim txt As TextBox = FirstTextBox(c)
+            If txt IsNot Nothing Then Return txt
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        tmr.Stop()
+        tmr.Dispose()
+    End Sub
+
+End Class

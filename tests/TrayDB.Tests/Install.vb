@@ -1,0 +1,35 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' A fresh install in a folder of its own: the ApplicationData folder with the empty TrayDB.cfg and
+''' TrayDB.sys that the installer leaves, and the program's folder where the build put it.
+''' </summary>
+Public Module Install
+
+    Public ReadOnly ProgramFolder As String = Path.GetDirectoryName(GetType(TrayDB.frmMain).Assembly.Location) & Path.DirectorySeparatorChar
+
+    Public Function Fresh() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "traydb-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDir)
+        File.WriteAllText(Path.Combine(sDir, "TrayDB.cfg"), "")
+        File.WriteAllText(Path.Combine(sDir, "TrayDB.sys"), "")
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sDir)
+        TrayDB.sAppPath = ProgramFolder
+        Return sDir
+    End Function
+
+    ''' <summary>Starts the main window as the program does, answering its boxes.</summary>
+    Public Function Start(ByVal answers As Answers) As TrayDB.frmMain
+        Dim frm As New TrayDB.frmMain
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
+
+    ''' <summary>Leaves the program through File > Exit, which saves its settings.</summary>
+    Public Sub ExitProgram(ByVal frm As TrayDB.frmMain)
+        frm.ExitToolStripMenuItem.PerformClick()
+        frm.Dispose()
+    End Sub
+
+End Module
