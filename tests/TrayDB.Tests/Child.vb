@@ -1,0 +1,63 @@
+''' <summary>
+''' A program started as its own process on the test's display, for the jobs that end the process
+''' or read its command line; xdotool finds, measures and clicks its windows.
+''' </summary>
+Public Class Child
+    Implements IDisposable
+
+    Public ReadOnly Proc As Process
+
+    Public Sub New(ByVal sExe As String, ByVal sArgs As String, ByVal sConfigHome As String)
+        Dim psi As New ProcessStartInfo("mono", """" & sExe & """ " & sArgs) With {.UseShellExecute = False}
+        psi.EnvironmentVariables("XDG_CONFIG_HOME") = sConfigHome
+        Proc = Process.Start(psi)
+    End Sub
+
+    ''' <summary>The id of the first window whose title matches the pattern, waiting up to 20 seconds.</summary>
+    Public Shared Function Window(ByVal sPattern As String) As String
+        Dim sId As String = Xdo("search --sync --onlyvisible --name """ & sPattern & """").Trim
+        Return sId.Split(ControlChars.Lf).First
+    End Function
+
+    Public Shared Function Size(ByVal sWindow As String) As Drawing.Size
+        Dim shell As Dictionary(Of String, String) = Xdo("getwindowgeometry --shell " & sWindow).Split(ControlChars.Lf).Where(Function(l) l.Contains("=")).ToDictionary(Function(l) l.Split("="c)(0), Function(l) l.Split("="c)(1))
+        Return New Drawing.Size(CInt(shell("WIDTH")), CInt(shell("HEIGHT")))
+    End Function
+
+    Public Shared Sub Click(ByVal sWindow As String, ByVal x As Integer, ByVal y As Integer)
+        Xdo("mousemove --window " & sWindow & " " & x & " " & y)
+        Threading.Thread.Sleep(300)
+        Xdo("click 1")
+        Threading.Thread.Sleep(700)
+    End Sub
+
+    ''' <summary>The colour of one pixel of the window, as ImageMagick names it.</summary>
+    Public Shared Function Pixel(ByVal sWindow As String, ByVal x As Integer, ByVal y As Integer) As String
+        Dim sShot As String = Path.GetTempFileName & ".png"
+        Threading.Thread.Sleep(500)
+        Run("import", "-window " & sWindow & " " & sShot)
+        Return Run("convert", sShot & " -format %[pixel:p{" & x & "," & y & "}] info:").Trim
+    End Function
+
+    Public Function Ended(ByVal nSeconds As Integer) As Boolean
+        Return Proc.WaitForExit(nSeconds * 1000)
+    End Function
+
+    Private Shared Function Xdo(ByVal sArgs As String) As String
+        Return Run("timeout", "20 xdotool " & sArgs)
+    End Function
+
+    Private Shared Function Run(ByVal sFile As String, ByVal sArgs As String) As String
+        Dim psi As New ProcessStartInfo(sFile, sArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(psi)
+            Dim sOut As String = p.StandardOutput.ReadToEnd
+            p.WaitForExit()
+            Return sOut
+        End Using
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Proc.HasExited Then Proc.Kill()
+    End Sub
+
+End Class
