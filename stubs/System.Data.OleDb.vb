@@ -113,7 +113,14 @@ Namespace Global.System.Data.OleDb
                 p.Value = If(sTable, "")
                 cmd.Parameters.Add(p)
                 Using rdr As DbDataReader = cmd.ExecuteReader
-                    dt.Load(rdr)
+                    For i As Integer = 0 To rdr.FieldCount - 1
+                        dt.Columns.Add(rdr.GetName(i), GetType(Object))
+                    Next
+                    Do While rdr.Read
+                        Dim aValues(rdr.FieldCount - 1) As Object
+                        rdr.GetValues(aValues)
+                        dt.Rows.Add(aValues)
+                    Loop
                 End Using
             End Using
             Return dt

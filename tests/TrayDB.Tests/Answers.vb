@@ -23,15 +23,21 @@ Public Class Answers
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-            If Not f.Modal OrElse handled.Contains(f) Then Continue For
+            ' A window is answered once it has loaded and been shown.
+            If Not f.Modal OrElse handled.Contains(f) OrElse Not CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)) Then Continue For
             handled.Add(f)
             Dim fldText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Seen.Add(f.Text & ": " & If(fldText Is Nothing, "", CStr(fldText.GetValue(f))))
             If Handler IsNot Nothing AndAlso Handler(f) Then Continue For
             Dim reply As Object = If(replies.Count > 0, replies.Dequeue, Nothing)
-            If TypeOf reply Is String Then
+            If TypeOf reply Is String AndAlso FirstTextBox(f) IsNot Nothing Then
                 FirstTextBox(f).Text = CStr(reply)
                 f.DialogResult = DialogResult.OK
+            ElseIf TypeOf reply Is String Then
+                ' A file dialog: the name goes into its editable combo box, then Open or Save.
+                Dim cbo As ComboBox = All(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                cbo.Text = CStr(reply)
+                All(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
             ElseIf reply IsNot Nothing Then
                 f.DialogResult = CType(reply, DialogResult)
             ElseIf fldText IsNot Nothing Then
@@ -43,13 +49,16 @@ Public Class Answers
         Next
     End Sub
 
+    Public Sub Add(ByVal answer As Object)
+        replies.Enqueue(answer)
+    End Sub
+
     Public Shared Function FirstTextBox(ByVal ctl As Control) As TextBox
-        For Each c As Control In ctl.Controls
-            If TypeOf c Is TextBox Then Return CType(c, TextBox)
-            Dim txt As TextBox = FirstTextBox(c)
-            If txt IsNot Nothing Then Return txt
-        Next
-        Return Nothing
+        Return All(ctl).OfType(Of TextBox).FirstOrDefault
+    End Function
+
+    Public Shared Function All(ByVal ctl As Control) As IEnumerable(Of Control)
+        Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(All(c)))
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
