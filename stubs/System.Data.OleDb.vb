@@ -52,7 +52,12 @@ Namespace Global.System.Data.OleDb
                 Inner = New SqliteConnection("Data Source=" & sFile)
                 bServer = False
             End If
-            Inner.Open()
+            Try
+                Inner.Open()
+            Catch ex As DbException
+                ' Raised as the provider raises it: a COM error with OLE DB's E_FAIL.
+                Throw New Runtime.InteropServices.COMException(ex.Message, &H80004005)
+            End Try
         End Sub
 
         Private Shared Function Value(ByVal csb As DbConnectionStringBuilder, ByVal sKey As String) As Object
@@ -325,6 +330,8 @@ Namespace Global.System.Data.OleDb
         Private Function Builder() As DbCommandBuilder
             If cb Is Nothing Then
                 cb = If(oda.SelectCommand.Connection.bServer, CType(New NpgsqlCommandBuilder, DbCommandBuilder), New SqliteCommandBuilder)
+                ' Rows are found by their key, as the engine keeps dates in its own text form.
+                cb.ConflictOption = ConflictOption.OverwriteChanges
                 cb.DataAdapter = oda.Inner
             End If
             Return cb

@@ -389,6 +389,7 @@ Partial Public Class frmMain
 
         sColumnNames = Nothing
         sColNames = Nothing
+        sPrimaryTable = CStr(cboTables.SelectedItem)
 
         PopulateFields()
 
@@ -618,6 +619,7 @@ Partial Public Class frmMain
                     Exit Sub
                 End If
             End If
+            PopulateFields()
 
         Else
             'If JET selected

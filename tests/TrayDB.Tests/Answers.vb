@@ -28,25 +28,30 @@ Public Class Answers
             handled.Add(f)
             Dim fldText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Seen.Add(f.Text & ": " & If(fldText Is Nothing, "", CStr(fldText.GetValue(f))))
-            If Handler IsNot Nothing AndAlso Handler(f) Then Continue For
-            Dim reply As Object = If(replies.Count > 0, replies.Dequeue, Nothing)
-            If TypeOf reply Is String AndAlso FirstTextBox(f) IsNot Nothing Then
-                FirstTextBox(f).Text = CStr(reply)
-                f.DialogResult = DialogResult.OK
-            ElseIf TypeOf reply Is String Then
-                ' A file dialog: the name goes into its editable combo box, then Open or Save.
-                Dim cbo As ComboBox = All(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                cbo.Text = CStr(reply)
-                All(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
-            ElseIf reply IsNot Nothing Then
-                f.DialogResult = CType(reply, DialogResult)
-            ElseIf fldText IsNot Nothing Then
-                Dim buttons As MessageBoxButtons = CType(f.GetType.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
-                f.DialogResult = If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK)
-            Else
-                f.Close()
-            End If
+            ' Answered from the window's own queue, so that a box it opens is answered in turn.
+            f.BeginInvoke(New Action(Sub() Respond(f, fldText)))
         Next
+    End Sub
+
+    Private Sub Respond(ByVal f As Form, ByVal fldText As FieldInfo)
+        If Handler IsNot Nothing AndAlso Handler(f) Then Exit Sub
+        Dim reply As Object = If(replies.Count > 0, replies.Dequeue, Nothing)
+        If TypeOf reply Is String AndAlso FirstTextBox(f) IsNot Nothing Then
+            FirstTextBox(f).Text = CStr(reply)
+            f.DialogResult = DialogResult.OK
+        ElseIf TypeOf reply Is String Then
+            ' A file dialog: the name goes into its editable combo box, then Open or Save.
+            Dim cbo As ComboBox = All(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+            cbo.Text = CStr(reply)
+            All(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
+        ElseIf reply IsNot Nothing Then
+            f.DialogResult = CType(reply, DialogResult)
+        ElseIf fldText IsNot Nothing Then
+            Dim buttons As MessageBoxButtons = CType(f.GetType.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
+            f.DialogResult = If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK)
+        Else
+            f.Close()
+        End If
     End Sub
 
     Public Sub Add(ByVal answer As Object)

@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 Public Class DataTests
 
     ''' <summary>A copy of the sample Access file for the test to work on.</summary>
@@ -17,6 +19,45 @@ Public Class DataTests
         Return frm
     End Function
 
+    ''' <summary>Connects to the test server (PostgreSQL, loaded by .ci/run) as a new user does.</summary>
+    Private Shared Sub Connect(ByVal frm As TrayDB.frmMain, ByVal nEngine As Integer, ByVal sPassword As String)
+        frm.cboJetEngines.SelectedIndex = nEngine
+        Assert.Equal("Connect", frm.btnSelectDSN.Text)
+        frm.cboServer.Text = "(local)"
+        frm.txtDB.Text = "traydb"
+        frm.txtUserName.Text = "traydb"
+        frm.txtPassword.Text = sPassword
+        frm.btnSelectDSN.PerformClick()
+    End Sub
+
+    Friend Shared Sub Raise(ByVal ctl As Control, ByVal sEvent As String)
+        GetType(Control).GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {EventArgs.Empty})
+    End Sub
+
+    Friend Shared Function Sqlite(ByVal sFile As String, ByVal sSQL As String) As String
+        Dim psi As New ProcessStartInfo("sqlite3", """" & sFile & """ """ & sSQL.Replace("""", "\""") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(psi)
+            Return p.StandardOutput.ReadToEnd.Trim
+        End Using
+    End Function
+
+    ''' <summary>Selects fields of the Customers table and runs Query; the test drives the grid.</summary>
+    Friend Shared Sub Query(ByVal frm As TrayDB.frmMain, ByVal boxes As Answers, ByVal drive As Action(Of TrayDB.frmDataGrid))
+        boxes.Handler = Function(f)
+                            If Not TypeOf f Is TrayDB.frmDataGrid Then Return False
+                            drive(CType(f, TrayDB.frmDataGrid))
+                            If f.Visible Then f.Close()
+                            Return True
+                        End Function
+        frm.btnQuery.PerformClick()
+        boxes.Handler = Nothing
+    End Sub
+
+    Friend Shared Function Page(ByVal grid As TrayDB.frmDataGrid) As String
+        Dim dt As Data.DataTable = CType(grid.Datagrid1.DataSource, Data.DataSet).Tables("Customers")
+        Return String.Join(",", dt.Rows.Cast(Of Data.DataRow).Select(Function(r) r(0).ToString))
+    End Function
+
     <Fact>
     Public Sub OpenAccessFillsTablesFieldsAndKey()
         Dim sDir As String = Install.Fresh()
@@ -29,30 +70,243 @@ Public Class DataTests
             frm.cboTables.SelectedIndex = 1
             Assert.Equal("FIELDS (6)", frm.lblFields.Text)
             Assert.Equal("CustomerID", frm.lstAvailableFields.Text)
+            frm.cboTables.SelectedIndex = 0
+            For Each c As Char In "cu"
+                Dim e As New KeyPressEventArgs(c)
+                GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.cboTables, {e})
+            Next
+            Assert.Equal("Customers", frm.cboTables.Text)
             Assert.Equal({"Open: "}, boxes.Seen)
             Install.ExitProgram(frm)
         End Using
     End Sub
 
     <Fact>
-    Public Sub QueryOpensGridOnFirstPage()
+    Public Sub ConnectToSqlServerAddsServerOrShowsError()
+        Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            For Each nEngine As Integer In {0, 1}
+                Connect(frm, nEngine, "traydb")
+                Assert.Equal("TABLES (2)", frm.lblTables.Text)
+                Assert.Equal("FIELDS (2)", frm.lblFields.Text)
+                Assert.Equal("CityID", frm.lstAvailableFields.Text)
+                Assert.Equal({"(local)"}, frm.cboServer.Items.Cast(Of String))
+            Next
+            Connect(frm, 0, "wrong")
+            Assert.Contains(boxes.Seen, Function(s) s.StartsWith("ERROR (bOpenDB #4): ") AndAlso s.Contains("password"))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FieldButtonsMoveFields()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+            frm.cboTables.SelectedIndex = 1
+            frm.lstAvailableFields.ClearSelected()
+            frm.lstAvailableFields.SelectedIndex = 1
+            frm.btnSelect.PerformClick()
+            frm.lstAvailableFields.SelectedIndex = 2
+            Raise(frm.lstAvailableFields, "DoubleClick")
+            Assert.Equal({"Name", "Joined"}, frm.lstSelectedFields.Items.Cast(Of String))
+            frm.lstSelectedFields.SelectedIndex = 1
+            frm.btnUp.PerformClick()
+            Assert.Equal({"Joined", "Name"}, frm.lstSelectedFields.Items.Cast(Of String))
+            frm.btnDown.PerformClick()
+            Assert.Equal({"Name", "Joined"}, frm.lstSelectedFields.Items.Cast(Of String))
+            frm.lstSelectedFields.ClearSelected()
+            frm.lstSelectedFields.SelectedIndex = 0
+            frm.btnDeselect.PerformClick()
+            Assert.Equal({"Joined"}, frm.lstSelectedFields.Items.Cast(Of String))
+            frm.btnSelectAll.PerformClick()
+            Assert.Equal("Selected Fields (6) ->", frm.lblSelectedFields.Text)
+            frm.btnDeselectAll.PerformClick()
+            Assert.Equal(0, frm.lstSelectedFields.Items.Count)
+            frm.lstAvailableFields.SelectedIndex = 3
+            frm.btnGetPrimaryKey.PerformClick()
+            Assert.Equal("CustomerID", frm.lstAvailableFields.Text)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    ''' <summary>Picks table, field and display field in the Database Schema window.</summary>
+    Private Shared Function Schema(ByVal sTable As String, ByVal sField As String, ByVal sDisplay As String) As Func(Of Form, Boolean)
+        Return Function(f)
+                   If Not TypeOf f Is TrayDB.frmSchema Then Return False
+                   Dim trv As TreeView = CType(f, TrayDB.frmSchema).trvSchema
+                   Dim node As TreeNode = trv.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sTable)
+                   trv.SelectedNode = node.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sField)
+                   trv.SelectedNode = node.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = sDisplay)
+                   Return True
+               End Function
+    End Function
+
+    <Fact>
+    Public Sub LookupLinksFieldToAnotherTable()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
             frm.cboTables.SelectedIndex = 1
             frm.btnSelectAll.PerformClick()
-            Dim sTitle As String = Nothing, nRows As Integer
+            frm.lstSelectedFields.SelectedIndex = 4
+            boxes.Handler = Schema("Cities", "CityID", "CityName")
+            Raise(frm.lstSelectedFields, "DoubleClick")
+            Assert.Equal("CityID -> [Cities].CityID.{CityName}", frm.lstSelectedFields.Items(4))
+            Assert.Contains("DISPLAY NAME: Select Field To Display.", boxes.Seen)
+            frm.lstSelectedFields.SelectedIndex = 1
+            boxes.Handler = Schema("Customers", "CustomerID", "Name")
+            Raise(frm.lstSelectedFields, "DoubleClick")
+            Assert.Equal("Name", frm.lstSelectedFields.Items(1))
+            Assert.Contains("WARNING: Cannot link to the same table!", boxes.Seen)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FilterBuildsCriteria()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            frm.lstSelectedFields.SelectedIndex = 4
+            boxes.Handler = Schema("Cities", "CityID", "CityName")
+            Raise(frm.lstSelectedFields, "DoubleClick")
+            boxes.Handler = Nothing
+            frm.chkUseFilter.Checked = True
+            Assert.Equal(6, frm.cboField.Items.Count)
+            frm.cboField.SelectedIndex = 1
+            frm.cboConditional.SelectedIndex = 1
+            frm.txtSelectFilter.Text = "A"
+            frm.btnAddCriteria.PerformClick()
+            Assert.Equal("[Name] LIKE 'A%'", frm.txtCurrentFilter.Text)
+            frm.cboField.SelectedIndex = 4
+            Assert.True(frm.cboSelectFilter.Visible)
+            Assert.Equal({"Ogdenville", "Shelbyville", "Springfield"}, frm.cboSelectFilter.Items.Cast(Of Object).Select(Function(o) o.ToString))
+            frm.btnAddCriteria.PerformClick()
+            Assert.Contains("WARNING: Please select AND or OR!", boxes.Seen)
+            frm.cboAndOr.SelectedIndex = 0
+            frm.btnAddCriteria.PerformClick()
+            Assert.Equal("[Name] LIKE 'A%' OR [CityID] = 3", frm.txtCurrentFilter.Text)
+            frm.btnClearFilter.PerformClick()
+            Assert.Equal("", frm.txtCurrentFilter.Text)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridPagesThroughRecordsOnBothEngines()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+            For Each bServer As Boolean In {False, True}
+                If bServer Then Connect(frm, 0, "traydb")
+                frm.cboTables.SelectedIndex = 1
+                frm.btnSelectAll.PerformClick()
+                Dim pages As New List(Of String)
+                Query(frm, boxes, Sub(grid)
+                                      pages.Add(grid.Text & grid.lblRecords.Text)
+                                      pages.Add(Page(grid))
+                                      grid.btnNext.PerformClick() : pages.Add(Page(grid))
+                                      grid.btnLast.PerformClick() : pages.Add(Page(grid))
+                                      grid.btnPrevious.PerformClick() : pages.Add(Page(grid))
+                                      grid.btnFirst.PerformClick() : pages.Add(Page(grid))
+                                      grid.txtPageNum.Text = "3" : grid.btnGoto.PerformClick() : pages.Add(Page(grid))
+                                      grid.txtPageNum.Text = "" : grid.btnGoto.PerformClick()
+                                      grid.txtPageNum.Text = "4" : grid.btnGoto.PerformClick()
+                                      grid.mnuShowSQL.PerformClick()
+                                  End Sub)
+                Assert.Equal({" [12 records] of 3", "1,2,3,4,5", "6,7,8,9,10", "11,12", "6,7,8,9,10", "1,2,3,4,5", "8,9,10,11,12"}, pages)
+                Assert.Contains("WARNING: Please enter a page number!", boxes.Seen)
+                Assert.Contains("WARNING: Page # must be in the range [1,3]", boxes.Seen)
+            Next
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridWritesEditsNewRowsDeletesAndCopies()
+        Dim sDir As String = Install.Fresh()
+        Dim sFile As String = SampleFile(sDir)
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, sFile)
+            boxes.Add("100")
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            Dim nGrids As Integer = 0
+            Query(frm, boxes, Sub(grid)
+                                  nGrids += 1
+                                  If nGrids > 1 Then Exit Sub
+                                  Dim dt As Data.DataTable = CType(grid.Datagrid1.DataSource, Data.DataSet).Tables("Customers")
+                                  dt.Rows(0)("Name") = "Alice Archer"
+                                  dt.Rows(1).Delete()
+                                  grid.btnUpdate.PerformClick()
+                                  grid.btnCopyRow.PerformClick()
+                              End Sub)
+            Assert.Equal(2, nGrids)
+            Assert.Equal("Alice Archer", Sqlite(sFile, "SELECT Name FROM Customers WHERE CustomerID = 1"))
+            Assert.Equal("", Sqlite(sFile, "SELECT Name FROM Customers WHERE CustomerID = 2"))
+            Assert.Equal("Alice Archer", Sqlite(sFile, "SELECT Name FROM Customers WHERE CustomerID = 100"))
+            Assert.Contains(boxes.Seen, Function(s) s.StartsWith("COLUMN WITH UNIQUE VALUE: "))
+            Query(frm, boxes, Sub(grid)
+                                  Dim dt As Data.DataTable = CType(grid.Datagrid1.DataSource, Data.DataSet).Tables("Customers")
+                                  dt.Rows.Add(200, "Zed Zane")
+                                  grid.btnUpdate.PerformClick()
+                              End Sub)
+            Assert.Equal("Zed Zane", Sqlite(sFile, "SELECT Name FROM Customers WHERE CustomerID = 200"))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridSearchesLooksUpAndFilters()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            frm.lstSelectedFields.SelectedIndex = 4
+            boxes.Handler = Schema("Cities", "CityID", "CityName")
+            Raise(frm.lstSelectedFields, "DoubleClick")
+            frm.chkUseFilter.Checked = True
+            frm.txtCurrentFilter.Text = "[Active] = True"
+            Dim sTitle As String = Nothing, nRow As Integer, aLookup() As String = Nothing
+            Query(frm, boxes, Sub(grid)
+                                  sTitle = grid.Text & grid.lblRecords.Text
+                                  grid.cboField.SelectedIndex = 1
+                                  grid.cboConditional.SelectedIndex = 1
+                                  grid.txtSelectFilter.Text = "gre"
+                                  nRow = grid.Datagrid1.CurrentRowIndex
+                                  Dim col As DataGridTextBoxColumn = CType(grid.Datagrid1.TableStyles(0).GridColumnStyles(4), DataGridTextBoxColumn)
+                                  aLookup = col.TextBox.AutoCompleteCustomSource.Cast(Of String).ToArray
+                              End Sub)
+            Assert.Equal(" [8 records] of 2", sTitle)
+            Assert.Equal(4, nRow)
+            Assert.Equal({"3", "2", "1"}, aLookup)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PreviewSqlShowsFirstPageWithoutConnecting()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+            frm.cboTables.SelectedIndex = 1
+            frm.lstAvailableFields.ClearSelected()
+            frm.lstAvailableFields.SelectedIndex = 1
+            frm.btnSelect.PerformClick()
+            Dim sSQL As String = Nothing
             boxes.Handler = Function(f)
-                                If Not TypeOf f Is TrayDB.frmDataGrid Then Return False
-                                Dim grid As TrayDB.frmDataGrid = CType(f, TrayDB.frmDataGrid)
-                                sTitle = grid.Text & grid.lblRecords.Text
-                                nRows = CType(grid.Datagrid1.DataSource, Data.DataSet).Tables("Customers").Rows.Count
-                                grid.Close()
+                                If Not TypeOf f Is TrayDB.frmSQL Then Return False
+                                sSQL = CType(f, TrayDB.frmSQL).txtSQL.Text
+                                f.Close()
                                 Return True
                             End Function
-            frm.btnQuery.PerformClick()
-            Assert.Equal(" [12 records] of 3", sTitle)
-            Assert.Equal(5, nRows)
+            frm.mnuPreviewSQLToolStripMenuItem.PerformClick()
+            Assert.Equal("SELECT TOP 5 [Name] FROM [Customers] ORDER BY [Name]", sSQL)
             Install.ExitProgram(frm)
         End Using
     End Sub
