@@ -64,6 +64,7 @@ Public Class Register
             sMachineID = arrRegFields(5)
 
             SaveRegInfo()
+            sRegistrationID = txtRID.Text
 
             bRegistered = True
 

@@ -7,8 +7,8 @@ Public Class Child
 
     Public ReadOnly Proc As Process
 
-    Public Sub New(ByVal sExe As String, ByVal sArgs As String, ByVal sConfigHome As String)
-        Dim psi As New ProcessStartInfo("mono", """" & sExe & """ " & sArgs) With {.UseShellExecute = False}
+    Public Sub New(ByVal sRuntime As String, ByVal sExe As String, ByVal sArgs As String, ByVal sConfigHome As String)
+        Dim psi As New ProcessStartInfo(sRuntime, """" & sExe & """ " & sArgs) With {.UseShellExecute = False}
         psi.EnvironmentVariables("XDG_CONFIG_HOME") = sConfigHome
         Proc = Process.Start(psi)
     End Sub
@@ -28,6 +28,12 @@ Public Class Child
         Xdo("mousemove --window " & sWindow & " " & x & " " & y)
         Threading.Thread.Sleep(300)
         Xdo("click 1")
+        Threading.Thread.Sleep(700)
+    End Sub
+
+    Public Shared Sub Press(ByVal sWindow As String, ByVal sKey As String)
+        Xdo("windowfocus --sync " & sWindow)
+        Xdo("key --window " & sWindow & " " & sKey)
         Threading.Thread.Sleep(700)
     End Sub
 

@@ -17,7 +17,7 @@ Public Class DisplayImageTests
     End Function
 
     Private Shared Function Viewer(ByVal sFile As String, ByVal bFit As Boolean, ByVal sConfigHome As String) As Child
-        Return New Child(Install.ProgramFolder & "DisplayImage.exe", """" & sFile & "~" & bFit.ToString & """", sConfigHome)
+        Return New Child("mono", Install.ProgramFolder & "DisplayImage.exe", """" & sFile & "~" & bFit.ToString & """", sConfigHome)
     End Function
 
     <Fact>
