@@ -11,11 +11,12 @@ Namespace Global.JRO
         Public Sub CompactDatabase(ByVal sSourceConnection As String, ByVal sDestConnection As String)
             Dim csbSource As New DbConnectionStringBuilder With {.ConnectionString = sSourceConnection}
             Dim csbDest As New DbConnectionStringBuilder With {.ConnectionString = sDestConnection}
-            Using cn As New SqliteConnection("Data Source=" & CStr(csbSource("Data Source")))
+            ' Jet takes Windows paths; the engine here wants the system's separators.
+            Using cn As New SqliteConnection("Data Source=" & CStr(csbSource("Data Source")).Replace("\", IO.Path.DirectorySeparatorChar))
                 cn.Open()
                 Using cmd As DbCommand = cn.CreateCommand
                     cmd.CommandText = "VACUUM INTO @dest"
-                    cmd.Parameters.Add(New SqliteParameter("@dest", CStr(csbDest("Data Source"))))
+                    cmd.Parameters.Add(New SqliteParameter("@dest", CStr(csbDest("Data Source")).Replace("\", IO.Path.DirectorySeparatorChar)))
                     cmd.ExecuteNonQuery()
                 End Using
             End Using

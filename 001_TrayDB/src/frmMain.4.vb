@@ -58,6 +58,7 @@ Partial Public Class frmMain
         End If
         LoadConfig()
         mnuCompactAccess200020022003MDBToolStripMenuItem.Checked = CBool(hshAppSettings.Item("Main_CompactMDB"))
+        bAutoCompactMDB = mnuCompactAccess200020022003MDBToolStripMenuItem.Checked
         ' An empty FirstRun means no settings were saved yet, so defaults and a new licence record
         ' are written instead of checked.
         If hshAppSettings.Item("FirstRun") = vbNullString Then

@@ -675,6 +675,7 @@ Partial Public Class frmMain
                 If File.Exists(sSQLFile) Then File.Delete(sSQLFile)
                 lstQueries.Items.RemoveAt(lstQueries.SelectedIndex)
                 If lstQueries.Items.Count > 0 Then lstQueries.SelectedIndex = 0
+                lblQueries.Text = "QUERIES (" & lstQueries.Items.Count.ToString() & ")"
             End If
         Catch ex
             MessageBox.Show(ex.Message, "ERROR (btnDelete_Click)", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -372,6 +372,7 @@ Partial Public Class frmMain
     Private Sub mnuCompactAccess200020022003MDBToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCompactAccess200020022003MDBToolStripMenuItem.Click
         mnuCompactAccess200020022003MDBToolStripMenuItem.Checked = Not mnuCompactAccess200020022003MDBToolStripMenuItem.Checked
         hshAppSettings("Main_CompactMDB") = mnuCompactAccess200020022003MDBToolStripMenuItem.Checked
+        bAutoCompactMDB = mnuCompactAccess200020022003MDBToolStripMenuItem.Checked
         ' The warning appears only when the option is switched on.
         If mnuCompactAccess200020022003MDBToolStripMenuItem.Checked Then
             MessageBox.Show("Compacting version of Access MDB earlier than 2000 will damage the MDB!", "WARNING!", MessageBoxButtons.OK, MessageBoxIcon.Information)

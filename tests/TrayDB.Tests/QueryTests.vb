@@ -1,0 +1,156 @@
+Public Class QueryTests
+
+    ''' <summary>Opens a copy of the sample file and selects Customers with a lookup and a filter.</summary>
+    Private Shared Function Prepared(ByVal boxes As Answers, ByVal sDir As String) As TrayDB.frmMain
+        Dim sFile As String = Path.Combine(sDir, "Samples.MDB")
+        File.Copy(Install.ProgramFolder & "Databases/Samples.MDB", sFile)
+        Dim frm As TrayDB.frmMain = Install.Start(boxes)
+        frm.cboJetEngines.SelectedIndex = 2
+        boxes.Add(sFile)
+        frm.btnSelectDSN.PerformClick()
+        frm.cboTables.SelectedIndex = 1
+        frm.btnSelectAll.PerformClick()
+        frm.chkUseFilter.Checked = True
+        frm.txtCurrentFilter.Text = "[Active] = True"
+        Return frm
+    End Function
+
+    Private Shared Function Queries(ByVal sDir As String) As String()
+        Return Directory.GetFiles(sDir, "*.sql").Select(Function(f) Path.GetFileNameWithoutExtension(f)).OrderBy(Function(n) n).ToArray
+    End Function
+
+    <Fact>
+    Public Sub SaveSaveAsAndDeleteQueries()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
+            boxes.Add("")
+            frm.btnSaveAs.PerformClick()
+            Assert.Empty(Queries(sDir))
+            boxes.Add("Active customers")
+            frm.btnSaveAs.PerformClick()
+            Assert.Equal({"Active customers"}, Queries(sDir))
+            Assert.Equal("QUERIES (1)", frm.lblQueries.Text)
+            frm.txtCurrentFilter.Text = "[Active] = False"
+            boxes.Add(DialogResult.Yes)
+            frm.btnAdd.PerformClick()
+            Assert.Contains("[Active] = False", File.ReadAllLines(Path.Combine(sDir, "Active customers.sql")))
+            boxes.Add(DialogResult.Yes)
+            frm.btnDelete.PerformClick()
+            Assert.Empty(Queries(sDir))
+            Assert.Equal("QUERIES (0)", frm.lblQueries.Text)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClickedQueryLoadsBackWhole()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
+            boxes.Add("Active customers")
+            frm.btnSaveAs.PerformClick()
+            frm.mnuAutoLoadLastQueryToolStripMenuItem.PerformClick()
+            Install.ExitProgram(frm)
+        End Using
+        File.WriteAllText(Path.Combine(sDir, "Empty.sql"), "")
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            Assert.Equal(0, frm.lstSelectedFields.Items.Count)
+            frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Active customers")
+            DataTests.Raise(frm.lstQueries, "Click")
+            Assert.Equal("Customers", frm.cboTables.Text)
+            Assert.Equal(6, frm.lstSelectedFields.Items.Count)
+            Assert.True(frm.chkUseFilter.Checked)
+            Assert.Equal("[Active] = True", frm.txtCurrentFilter.Text)
+            frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Empty")
+            DataTests.Raise(frm.lstQueries, "Click")
+            Assert.Contains(boxes.Seen, Function(s) s.StartsWith("EMPTY QUERY FILE! (bLoadQuery): "))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoLoadLastQueryAtNextStart()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
+            boxes.Add("Active customers")
+            frm.btnSaveAs.PerformClick()
+            Install.ExitProgram(frm)
+        End Using
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            Assert.True(frm.mnuAutoLoadLastQueryToolStripMenuItem.Checked)
+            Assert.Equal(6, frm.lstSelectedFields.Items.Count)
+            frm.mnuAutoLoadLastQueryToolStripMenuItem.PerformClick()
+            Install.ExitProgram(frm)
+        End Using
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            Assert.False(frm.mnuAutoLoadLastQueryToolStripMenuItem.Checked)
+            Assert.Equal(0, frm.lstSelectedFields.Items.Count)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BackupCopiesEveryQuery()
+        Dim sDir As String = Install.Fresh()
+        Dim sBackup As String = Path.Combine(sDir, "backup")
+        Directory.CreateDirectory(sBackup)
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
+            For Each sName As String In {"One", "Two"}
+                boxes.Add(sName)
+                frm.btnSaveAs.PerformClick()
+            Next
+            TrayDB.hshAppSettings("Main_BackupQueriesPath") = sBackup
+            boxes.Add(DialogResult.OK)
+            frm.mnuBackupAllQueriesToolStripMenuItem.PerformClick()
+            Assert.Equal({"One", "Two"}, Queries(sBackup))
+            Assert.Contains("QUERIES BACKUP: Done!", boxes.Seen)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExitCompactsAccessFileWhenSwitchedOn()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
+            frm.mnuCompactAccess200020022003MDBToolStripMenuItem.PerformClick()
+            Assert.Contains(boxes.Seen, Function(s) s.StartsWith("WARNING!: Compacting"))
+            Install.ExitProgram(frm)
+        End Using
+        Assert.True(File.Exists(Path.Combine(sDir, "Samples.bak")))
+        Assert.False(File.Exists(Path.Combine(sDir, "NewDB.MDB")))
+        Assert.Equal("12", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT COUNT(*) FROM Customers"))
+    End Sub
+
+    <Fact>
+    Public Sub TrayHidesWindowAndSettingsComeBack()
+        Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            frm.btnDone.PerformClick()
+            Assert.False(frm.Visible)
+            frm.Visible = True
+            frm.Close()
+            Assert.False(frm.Visible)
+            Assert.False(frm.IsDisposed)
+            frm.Visible = True
+            frm.SetBounds(120, 130, 700, 640)
+            frm.cboJetEngines.SelectedIndex = 2
+            frm.ctmnuExit.PerformClick()
+            frm.Dispose()
+        End Using
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            Assert.Equal(New Drawing.Rectangle(120, 130, 700, 640), frm.Bounds)
+            Assert.Equal("Access 2000/2003", frm.cboJetEngines.Text)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+End Class
