@@ -15,6 +15,8 @@ Public Module Install
         File.WriteAllText(Path.Combine(sDir, "TrayDB.sys"), "")
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", sDir)
         TrayDB.sAppPath = ProgramFolder
+        ' A new process starts with no licence fields set.
+        TrayDB.dtFirstRunDate = Nothing : TrayDB.sMachineID = Nothing : TrayDB.bRegistered = False
         Return sDir
     End Function
 

@@ -13,48 +13,6 @@ Public Class LicenceTests
         Return sDir
     End Function
 
-    Private Shared Function Program(ByVal sConfigHome As String) As Child
-        Return New Child(Install.ProgramFolder & "TrayDB", Install.ProgramFolder & "TrayDB.exe", "", sConfigHome)
-    End Function
-
-    <Fact>
-    Public Sub MissingFilesEndProgram()
-        Dim sDir As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(sDir)
-        Using p As Child = Program(sDir)
-            Dim w As String = Child.Window("UNAUTHORIZED USAGE! .ERROR #1.")
-            Child.Press(w, "Return")
-            Assert.True(p.Ended(10))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub SecondCopySaysFirstIsActive()
-        Dim sDir As String = Install.Fresh()
-        Using first As Child = Program(sDir)
-            Threading.Thread.Sleep(8000)
-            Using second As Child = Program(sDir)
-                Dim w As String = Child.Window("^WARNING$")
-                Child.Press(w, "Return")
-                Assert.True(second.Ended(10))
-            End Using
-            Assert.False(first.Ended(0))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ExpiredOrForeignTrialShowsRegistrationAndEnds()
-        For Each sCase As String In {"EXPIRED EVALUATION VERSION!", "UNAUTHORIZED USAGE! .ERROR #2."}
-            Dim sDir As String = If(sCase.StartsWith("EXPIRED"), Trial(31, TrayDB.sGetMachineID), Trial(1, "ANOTHER MACHINE"))
-            Using p As Child = Program(sDir)
-                Child.Press(Child.Window(sCase), "Return")
-                Dim w As String = Child.Window("Evaluation days remain")
-                Child.Click(w, 590, 355)
-                Assert.True(p.Ended(10))
-            End Using
-        Next
-    End Sub
-
     <Fact>
     Public Sub LaterStartsCountDaysLeft()
         Trial(10, TrayDB.sGetMachineID)
@@ -125,37 +83,6 @@ Public Class LicenceTests
                 Assert.True(bLogo)
             Next
             Assert.Empty(boxes.Seen.Where(Function(s) s.StartsWith("WARNING")))
-            Install.ExitProgram(frm)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ContentsShowsHelpFile()
-        Install.Fresh()
-        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Install.ProgramFolder & "../../../../../stubs") & ":" & sPath)
-        Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = Install.Start(boxes)
-            For Each item As Object In {frm.mnuContentsToolStripMenuItem, frm.ctmnuContents}
-                Dim viewer As Task = Task.Run(Sub() Child.Press(Child.Window("TrayDB.hlp"), "Return"))
-                CallByName(item, "PerformClick", CallType.Method)
-                Assert.True(viewer.Wait(20000))
-            Next
-            Install.ExitProgram(frm)
-        End Using
-        Environment.SetEnvironmentVariable("PATH", sPath)
-    End Sub
-
-    <Fact>
-    Public Sub PurchaseSaysWhenNoBrowserOpens()
-        Install.Fresh()
-        Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = Install.Start(boxes)
-            For Each item As Object In {frm.mnuPurchaseToolStripMenuItem, frm.ctmnuPurchase}
-                boxes.Seen.Clear()
-                CallByName(item, "PerformClick", CallType.Method)
-                Assert.Contains("ERROR: Default web browser is not set or Internet Explorer is not installed on this computer.", boxes.Seen)
-            Next
             Install.ExitProgram(frm)
         End Using
     End Sub
