@@ -143,16 +143,23 @@ Public Class DataTests
                End Function
     End Function
 
+    ''' <summary>Opens a sample copy, selects every Customers field and links CityID to Cities.</summary>
+    Private Shared Function CustomersWithLookup(ByVal boxes As Answers, ByVal sDir As String) As TrayDB.frmMain
+        Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
+        frm.cboTables.SelectedIndex = 1
+        frm.btnSelectAll.PerformClick()
+        frm.lstSelectedFields.SelectedIndex = 4
+        boxes.Handler = Schema("Cities", "CityID", "CityName")
+        Raise(frm.lstSelectedFields, "DoubleClick")
+        boxes.Handler = Nothing
+        Return frm
+    End Function
+
     <Fact>
     Public Sub LookupLinksFieldToAnotherTable()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
-            frm.cboTables.SelectedIndex = 1
-            frm.btnSelectAll.PerformClick()
-            frm.lstSelectedFields.SelectedIndex = 4
-            boxes.Handler = Schema("Cities", "CityID", "CityName")
-            Raise(frm.lstSelectedFields, "DoubleClick")
+            Dim frm As TrayDB.frmMain = CustomersWithLookup(boxes, sDir)
             Assert.Equal("CityID -> [Cities].CityID.{CityName}", frm.lstSelectedFields.Items(4))
             Assert.Contains("DISPLAY NAME: Select Field To Display.", boxes.Seen)
             frm.lstSelectedFields.SelectedIndex = 1
@@ -168,13 +175,7 @@ Public Class DataTests
     Public Sub FilterBuildsCriteria()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
-            frm.cboTables.SelectedIndex = 1
-            frm.btnSelectAll.PerformClick()
-            frm.lstSelectedFields.SelectedIndex = 4
-            boxes.Handler = Schema("Cities", "CityID", "CityName")
-            Raise(frm.lstSelectedFields, "DoubleClick")
-            boxes.Handler = Nothing
+            Dim frm As TrayDB.frmMain = CustomersWithLookup(boxes, sDir)
             frm.chkUseFilter.Checked = True
             Assert.Equal(6, frm.cboField.Items.Count)
             frm.cboField.SelectedIndex = 1
@@ -264,12 +265,7 @@ Public Class DataTests
     Public Sub GridSearchesLooksUpAndFilters()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
-            frm.cboTables.SelectedIndex = 1
-            frm.btnSelectAll.PerformClick()
-            frm.lstSelectedFields.SelectedIndex = 4
-            boxes.Handler = Schema("Cities", "CityID", "CityName")
-            Raise(frm.lstSelectedFields, "DoubleClick")
+            Dim frm As TrayDB.frmMain = CustomersWithLookup(boxes, sDir)
             frm.chkUseFilter.Checked = True
             frm.txtCurrentFilter.Text = "[Active] = True"
             Dim sTitle As String = Nothing, nRow As Integer, aLookup() As String = Nothing
