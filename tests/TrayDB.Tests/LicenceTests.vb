@@ -13,6 +13,23 @@ Public Class LicenceTests
         Return sDir
     End Function
 
+    Private Shared Function Program(ByVal sConfigHome As String) As Child
+        Return New Child(Install.ProgramFolder & "TrayDB", Install.ProgramFolder & "TrayDB.exe", "", sConfigHome)
+    End Function
+
+    <Fact>
+    Public Sub MissingFilesEndProgram()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Using p As Child = Program(sDir)
+            Dim w As String = Child.Window("UNAUTHORIZED USAGE! .ERROR #1.")
+            Dim sz As Drawing.Size = Child.Size(w)
+            ' The box's OK button sits centred near its bottom edge.
+            Child.Click(w, sz.Width \ 2, sz.Height - 20)
+            Assert.True(p.Ended(10))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LaterStartsCountDaysLeft()
         Trial(10, TrayDB.sGetMachineID)
