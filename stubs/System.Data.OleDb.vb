@@ -235,7 +235,7 @@ Namespace Global.System.Data.OleDb
         Implements IDisposable
 
         Friend Inner As DbDataAdapter
-        Private cmdSelect, cmdUpdate, cmdInsert, cmdDelete As OleDbCommand
+        Private cmdSelect As OleDbCommand
 
         Public Sub New()
         End Sub
@@ -255,32 +255,20 @@ Namespace Global.System.Data.OleDb
             End Set
         End Property
 
-        Public Property UpdateCommand As OleDbCommand
-            Get
-                Return cmdUpdate
-            End Get
+        Public WriteOnly Property UpdateCommand As OleDbCommand
             Set(ByVal value As OleDbCommand)
-                cmdUpdate = value
                 Inner.UpdateCommand = value.Inner
             End Set
         End Property
 
-        Public Property InsertCommand As OleDbCommand
-            Get
-                Return cmdInsert
-            End Get
+        Public WriteOnly Property InsertCommand As OleDbCommand
             Set(ByVal value As OleDbCommand)
-                cmdInsert = value
                 Inner.InsertCommand = value.Inner
             End Set
         End Property
 
-        Public Property DeleteCommand As OleDbCommand
-            Get
-                Return cmdDelete
-            End Get
+        Public WriteOnly Property DeleteCommand As OleDbCommand
             Set(ByVal value As OleDbCommand)
-                cmdDelete = value
                 Inner.DeleteCommand = value.Inner
             End Set
         End Property
