@@ -1564,6 +1564,7 @@ Public Class frmDataGrid
 
         If n = DialogResult.Yes Then
             sColumnNames(nCol) = sColN(nCol)
+            TblStyle.GridColumnStyles(nCol).HeaderText = sColumnNames(nCol)
 
             sColNames = sColumnNames(0)
             For i As Int32 = 1 To sColumnNames.GetLength(0) - 1

@@ -3,14 +3,14 @@ Imports System.Reflection
 Public Class DataTests
 
     ''' <summary>A copy of the sample Access file for the test to work on.</summary>
-    Private Shared Function SampleFile(ByVal sDir As String) As String
+    Friend Shared Function SampleFile(ByVal sDir As String) As String
         Dim sFile As String = Path.Combine(sDir, "Samples.MDB")
         File.Copy(Install.ProgramFolder & "Databases/Samples.MDB", sFile)
         Return sFile
     End Function
 
     ''' <summary>Opens the Access file as a new user does: engine, Select Access MDB, the file.</summary>
-    Private Shared Function OpenAccess(ByVal boxes As Answers, ByVal sFile As String) As TrayDB.frmMain
+    Friend Shared Function OpenAccess(ByVal boxes As Answers, ByVal sFile As String) As TrayDB.frmMain
         Dim frm As TrayDB.frmMain = Install.Start(boxes)
         frm.cboJetEngines.SelectedIndex = 2
         Assert.Equal("Select Access MDB", frm.btnSelectDSN.Text)

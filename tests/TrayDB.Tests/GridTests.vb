@@ -1,0 +1,165 @@
+Imports System.Drawing
+Imports System.Reflection
+
+Public Class GridTests
+
+    ''' <summary>Opens a sample copy, selects every Customers field and saves it as the new query
+    ''' "Grid", which starts its grid settings afresh.</summary>
+    Private Shared Function Customers(ByVal boxes As Answers, ByVal sDir As String) As TrayDB.frmMain
+        Dim frm As TrayDB.frmMain = DataTests.OpenAccess(boxes, DataTests.SampleFile(sDir))
+        frm.cboTables.SelectedIndex = 1
+        frm.btnSelectAll.PerformClick()
+        boxes.Add("Grid")
+        frm.btnSaveAs.PerformClick()
+        Return frm
+    End Function
+
+    ''' <summary>Runs Query. The first grid is driven by the first action, and each grid that an
+    ''' option reopens by the next one. Returns how many grids opened.</summary>
+    Private Shared Function Grids(ByVal frm As TrayDB.frmMain, ByVal boxes As Answers, ParamArray drives() As Action(Of TrayDB.frmDataGrid)) As Integer
+        Dim n As Integer = 0
+        DataTests.Query(frm, boxes, Sub(grid)
+                                        If n < drives.Length Then drives(n)(grid)
+                                        n += 1
+                                    End Sub)
+        Return n
+    End Function
+
+    ''' <summary>A left click on a cell of the grid.</summary>
+    Private Shared Sub ClickCell(ByVal grid As TrayDB.frmDataGrid, ByVal nRow As Integer, ByVal nCol As Integer)
+        grid.Datagrid1.CurrentCell = New DataGridCell(nRow, nCol)
+        Dim r As Rectangle = grid.Datagrid1.GetCellBounds(nRow, nCol)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)
+        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {e})
+    End Sub
+
+    ''' <summary>Answers the next Font or Color dialog as a user does: picks the named entries of
+    ''' its lists, or types the red, green and blue values, then presses OK.</summary>
+    Private Shared Sub Choose(ByVal boxes As Answers, ParamArray sChoices() As String)
+        Dim previous As Func(Of Form, Boolean) = boxes.Handler
+        boxes.Handler = Function(f)
+                            If f.Text <> "Font" AndAlso f.Text <> "Color" Then Return previous(f)
+                            boxes.Handler = previous
+                            Dim ctls As List(Of Control) = Answers.All(f).ToList
+                            If f.Text = "Color" Then
+                                Dim rgb As TextBox() = ctls.OfType(Of TextBox).OrderByDescending(Function(t) t.Left).Take(3).OrderBy(Function(t) t.Top).ToArray
+                                For i As Integer = 0 To 2
+                                    GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rgb(i), {New KeyPressEventArgs(sChoices(i)(0))})
+                                    rgb(i).Text = sChoices(i)
+                                Next
+                            Else
+                                For Each lst As ListControl In ctls.OfType(Of ListControl)
+                                    Dim items As IList = If(TypeOf lst Is ListBox, CType(CType(lst, ListBox).Items, IList), CType(CType(lst, ComboBox).Items, IList))
+                                    For Each o As Object In items
+                                        If sChoices.Contains(o.ToString) Then lst.SelectedIndex = items.IndexOf(o)
+                                    Next
+                                Next
+                            End If
+                            ctls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                            Return True
+                        End Function
+    End Sub
+
+    Private Shared Function Header(ByVal grid As TrayDB.frmDataGrid, ByVal nCol As Integer) As String
+        Return grid.Datagrid1.TableStyles(0).GridColumnStyles(nCol).HeaderText
+    End Function
+
+    Private Shared Function Saved(ByVal sDir As String) As String()
+        Return File.ReadAllLines(Path.Combine(sDir, "Grid.sql"))
+    End Function
+
+    ''' <summary>The colour of a cell's corner as the grid draws it.</summary>
+    Private Shared Function CellColor(ByVal grid As TrayDB.frmDataGrid, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+        Using bmp As New Bitmap(grid.Datagrid1.Width, grid.Datagrid1.Height)
+            grid.Datagrid1.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
+            Dim r As Rectangle = grid.Datagrid1.GetCellBounds(nRow, nCol)
+            Return bmp.GetPixel(r.X + 2, r.Y + 2).ToArgb
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ColumnNamesAndAppearanceAreKeptInTheQuery()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim headers As New List(Of String), colors As New List(Of Integer), aSaved As String() = Nothing
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 1)
+                    boxes.Add("Full name")
+                    grid.mnuSetCurrentColumnName.PerformClick()
+                    headers.Add(Header(grid, 1))
+                    grid.mnuClearCurrentColumnName.PerformClick()
+                    headers.Add(Header(grid, 1))
+                    boxes.Add("Full name")
+                    grid.mnuSetCurrentColumnName.PerformClick()
+                    Choose(boxes, "DejaVu Serif", "Bold", "12", "Red")
+                    grid.mnuFontName.PerformClick()
+                End Sub,
+                Sub(grid)
+                    ClickCell(grid, 0, 1)
+                    Choose(boxes, "0", "0", "255")
+                    grid.mnuBackColor.PerformClick()
+                End Sub,
+                Sub(grid)
+                    headers.Add(Header(grid, 1))
+                    colors.Add(CellColor(grid, 0, 1))
+                End Sub)
+            frm.btnAdd.PerformClick()
+            aSaved = Saved(sDir)
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 1)
+                    grid.mnuResetColumnAppearance.PerformClick()
+                End Sub,
+                Sub(grid) colors.Add(CellColor(grid, 0, 1)))
+            Assert.Equal({"Full name", "[Name]", "Full name"}, headers)
+            Assert.Equal({Color.Blue.ToArgb, Color.White.ToArgb}, colors)
+            Assert.Contains("[CustomerID],Full name,[Joined],[Active],[CityID],[Picture],", aSaved)
+            Assert.Contains("Name|DejaVu Serif,12,1," & Color.Red.ToArgb & "," & Color.Blue.ToArgb, aSaved)
+            frm.btnAdd.PerformClick()
+            Assert.Contains("Name", Saved(sDir))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OptionsSetPagingTitleAndTooltip()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim seen As New List(Of String)
+            Grids(frm, boxes,
+                Sub(grid) grid.mnuHideSortField.PerformClick(),
+                Sub(grid)
+                    seen.Add(grid.Datagrid1.TableStyles(0).GridColumnStyles(0).Width.ToString)
+                    grid.mnuHideSortField.PerformClick()
+                End Sub,
+                Sub(grid)
+                    boxes.Add("4")
+                    grid.mnuPageSize.PerformClick()
+                End Sub,
+                Sub(grid)
+                    seen.Add(grid.lblRecords.Text & ":" & DataTests.Page(grid))
+                    grid.mnuGoToLastRec.PerformClick()
+                    boxes.Add("2")
+                    grid.mnuColToDisplayAsRecTitle.PerformClick()
+                    boxes.Add("2")
+                    grid.mnuEnableToolTipInColumn.PerformClick()
+                    ClickCell(grid, 1, 0)
+                    seen.Add(grid.Datagrid1.CaptionText)
+                    Dim r As Rectangle = grid.Datagrid1.GetCellBounds(2, 0)
+                    GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0)})
+                    seen.Add(grid.ToolTip1.GetToolTip(grid.Datagrid1))
+                    boxes.Add("4")
+                    grid.mnuPageSize.PerformClick()
+                End Sub,
+                Sub(grid) seen.Add(DataTests.Page(grid)))
+            Assert.Equal({"0", " of 3:1,2,3,4", "Bob Brown", "Carol Clark", "9,10,11,12"}, seen)
+            frm.btnAdd.PerformClick()
+            Assert.Equal({"4", "", "1", "1", "0", "0", "True"}, Saved(sDir).Skip(20).Take(7))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+End Class
