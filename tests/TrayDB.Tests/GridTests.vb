@@ -162,4 +162,63 @@ Public Class GridTests
         End Using
     End Sub
 
+    Private Shared Function CellBox(ByVal grid As TrayDB.frmDataGrid, ByVal nCol As Integer) As TextBox
+        Return CType(grid.Datagrid1.TableStyles(0).GridColumnStyles(nCol), DataGridTextBoxColumn).TextBox
+    End Function
+
+    <Fact>
+    Public Sub MemoAutoCompleteAndUniqueColumns()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim bMemo As Boolean, aCompletions As String() = Nothing
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 1)
+                    boxes.Add("2")
+                    grid.mnuSetMemoFields.PerformClick()
+                End Sub,
+                Sub(grid)
+                    bMemo = CellBox(grid, 1).Multiline
+                    boxes.Add("2")
+                    grid.mnuEnableAutoComplete.PerformClick()
+                End Sub,
+                Sub(grid)
+                    CellBox(grid, 1).Text = "Zoe Zimmer"
+                    DataTests.Raise(CellBox(grid, 1), "Leave")
+                    boxes.Add("3")
+                    grid.mnuColWithUniqueValue.PerformClick()
+                    ClickCell(grid, 1, 0)
+                    boxes.Add("100")
+                    boxes.Add("1/2/2024")
+                    grid.btnCopyRow.PerformClick()
+                End Sub,
+                Sub(grid) aCompletions = CellBox(grid, 1).AutoCompleteCustomSource.Cast(Of String).ToArray)
+            Assert.True(bMemo)
+            Assert.Equal({"Zoe Zimmer"}, aCompletions)
+            Assert.Equal(2, boxes.Seen.Where(Function(s) s = "COLUMN WITH UNIQUE VALUE: ").Count)
+            Assert.Equal("Bob Brown|2024-01-02 00:00:00", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT Name, Joined FROM Customers WHERE CustomerID = 100"))
+            frm.btnAdd.PerformClick()
+            Assert.Equal({"2", "17", "3", "2"}, Saved(sDir).Skip(31).Take(4))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WidthsAndWindowSizeComeBack()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim sizes As New List(Of String)
+            Grids(frm, boxes, Sub(grid)
+                                  grid.Datagrid1.TableStyles(0).GridColumnStyles(1).Width = 250
+                                  grid.Width = 900
+                              End Sub)
+            Grids(frm, boxes, Sub(grid) sizes.Add(grid.Datagrid1.TableStyles(0).GridColumnStyles(1).Width & "," & grid.Width))
+            Assert.Equal({"250,900"}, sizes)
+            Assert.Equal("100", File.ReadAllLines(Path.Combine(sDir, "Grid.dat"))(0))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
 End Class
