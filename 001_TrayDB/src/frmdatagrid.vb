@@ -1429,7 +1429,7 @@ Public Class frmDataGrid
         If nReturn = DialogResult.OK Then
             ' The trailing separator is kept because file names are appended directly to this
             ' path.
-            sImagePath = FolderBrowserDialog1.SelectedPath & "\"
+            sImagePath = FolderBrowserDialog1.SelectedPath & Path.DirectorySeparatorChar
             hshAppSettings("ImagePath") = sImagePath
         End If
 
@@ -1501,7 +1501,7 @@ Public Class frmDataGrid
             If sAttachmentPath(nCol) Is Nothing = False Then FolderBrowserDialog1.SelectedPath = sAttachmentPath(nCol)
             Dim nReturn As DialogResult = FolderBrowserDialog1.ShowDialog
             If nReturn = DialogResult.OK Then
-                sAttachmentPath(nCol) = FolderBrowserDialog1.SelectedPath & "\"
+                sAttachmentPath(nCol) = FolderBrowserDialog1.SelectedPath & Path.DirectorySeparatorChar
 
                 mnuSetAttachPath.Text = "Set Attachment &Path [" & sAttachmentPath(nCol).ToString & "]"
 

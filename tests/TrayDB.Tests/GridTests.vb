@@ -68,12 +68,12 @@ Public Class GridTests
         Return File.ReadAllLines(Path.Combine(sDir, "Grid.sql"))
     End Function
 
-    ''' <summary>The colour of a cell's corner as the grid draws it.</summary>
-    Private Shared Function CellColor(ByVal grid As TrayDB.frmDataGrid, ByVal nRow As Integer, ByVal nCol As Integer) As Integer
+    ''' <summary>The colour of a cell's corner, or centre, as the grid draws it.</summary>
+    Private Shared Function CellColor(ByVal grid As TrayDB.frmDataGrid, ByVal nRow As Integer, ByVal nCol As Integer, Optional ByVal bCentre As Boolean = False) As Integer
         Using bmp As New Bitmap(grid.Datagrid1.Width, grid.Datagrid1.Height)
             grid.Datagrid1.DrawToBitmap(bmp, New Rectangle(Point.Empty, bmp.Size))
             Dim r As Rectangle = grid.Datagrid1.GetCellBounds(nRow, nCol)
-            Return bmp.GetPixel(r.X + 2, r.Y + 2).ToArgb
+            Return If(bCentre, bmp.GetPixel(r.X + r.Width \ 2, r.Y + r.Height \ 2), bmp.GetPixel(r.X + 2, r.Y + 2)).ToArgb
         End Using
     End Function
 
@@ -217,6 +217,76 @@ Public Class GridTests
             Grids(frm, boxes, Sub(grid) sizes.Add(grid.Datagrid1.TableStyles(0).GridColumnStyles(1).Width & "," & grid.Width))
             Assert.Equal({"250,900"}, sizes)
             Assert.Equal("100", File.ReadAllLines(Path.Combine(sDir, "Grid.dat"))(0))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    ''' <summary>Answers the next folder dialog: the user browses to the folder and presses OK.</summary>
+    Private Shared Sub Browse(ByVal boxes As Answers, ByVal grid As TrayDB.frmDataGrid, ByVal sFolder As String)
+        Dim previous As Func(Of Form, Boolean) = boxes.Handler
+        boxes.Handler = Function(f)
+                            If f.Text <> "Browse For Folder" Then Return previous(f)
+                            boxes.Handler = previous
+                            grid.FolderBrowserDialog1.SelectedPath = sFolder
+                            Answers.All(f).OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+                            Return True
+                        End Function
+    End Sub
+
+    ''' <summary>A folder of the test with a red 40 x 30 picture, a.png.</summary>
+    Private Shared Function Pictures(ByVal sDir As String) As String
+        Dim sPics As String = Path.Combine(sDir, "pics")
+        Directory.CreateDirectory(sPics)
+        Using bmp As New Bitmap(40, 30)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(Color.Red)
+            End Using
+            bmp.Save(Path.Combine(sPics, "a.png"), Imaging.ImageFormat.Png)
+        End Using
+        Return sPics
+    End Function
+
+    ''' <summary>Waits for the picture viewer that the grid starts and closes it. Gives its window
+    ''' title, found on the display, and its arguments.</summary>
+    Private Shared Function Viewer(ByVal sTitle As String) As Task(Of String)
+        Return Task.Run(Function()
+                            Dim sWindow As String = Child.Window(sTitle)
+                            Dim p As Process = Process.GetProcesses.First(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").Contains("DisplayImage.exe"))
+                            Dim aArgs As String() = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ControlChars.NullChar)
+                            p.Kill()
+                            Return If(sWindow = "", "", sTitle) & " " & aArgs(Array.FindIndex(aArgs, Function(a) a.EndsWith("DisplayImage.exe")) + 1)
+                        End Function)
+    End Function
+
+    <Fact>
+    Public Sub ImageColumnsDrawChooseAndOpenPictures()
+        Dim sDir As String = Install.Fresh()
+        Dim sPics As String = Pictures(sDir)
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim seen As New List(Of String)
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 5)
+                    Browse(boxes, grid, sPics)
+                    grid.mnuSetImagePath.PerformClick()
+                    boxes.Add("6")
+                    grid.mnuSetImageField.PerformClick()
+                End Sub,
+                Sub(grid)
+                    boxes.Add(Path.Combine(sPics, "a.png"))
+                    ClickCell(grid, 0, 5)
+                End Sub,
+                Sub(grid)
+                    seen.Add(Color.FromArgb(CellColor(grid, 0, 5, True)).Name)
+                    Dim closer As Task(Of String) = Viewer("a.png \(40 x 30\)")
+                    ClickCell(grid, 0, 5)
+                    seen.Add(closer.Result)
+                End Sub)
+            Assert.Equal({"ffff0000", "a.png \(40 x 30\) " & sPics & "/a.png~True"}, seen)
+            Assert.Equal("a.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT Picture FROM Customers WHERE CustomerID = 1"))
+            frm.btnAdd.PerformClick()
+            Assert.Equal({"6", "0", "0", "0", "0", "False", sPics & "/"}, Saved(sDir).Skip(21).Take(7))
             Install.ExitProgram(frm)
         End Using
     End Sub
