@@ -3,8 +3,8 @@ Imports System.Reflection
 ''' <summary>
 ''' Answers the modal windows the program opens while a test drives it, in order: a DialogResult
 ''' presses that button, a String is typed into the window's first text box and confirmed, and with
-''' no reply left a message box takes its first button and any other window is closed. Each window
-''' is recorded as "caption: text".
+''' no reply left a message box takes its first button, a window with Cancel is cancelled and any
+''' other window is closed. Each window is recorded as "caption: text".
 ''' </summary>
 Public Class Answers
     Implements IDisposable
@@ -24,13 +24,22 @@ Public Class Answers
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
             ' A window is answered once it has loaded and been shown.
-            If Not f.Modal OrElse handled.Contains(f) OrElse Not CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)) Then Continue For
+            If Not f.Modal OrElse Not f.Visible OrElse handled.Contains(f) OrElse Not CBool(GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)) Then Continue For
             handled.Add(f)
+            AddHandler f.VisibleChanged, AddressOf Hidden
             Dim fldText As FieldInfo = f.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Seen.Add(f.Text & ": " & If(fldText Is Nothing, "", CStr(fldText.GetValue(f))))
             ' Answered from the window's own queue, so that a box it opens is answered in turn.
             f.BeginInvoke(New Action(Sub() Respond(f, fldText)))
         Next
+    End Sub
+
+    ''' <summary>A dialog that was hidden may be shown again, and is then answered again.</summary>
+    Private Sub Hidden(ByVal sender As Object, ByVal e As EventArgs)
+        Dim f As Form = CType(sender, Form)
+        If f.Visible Then Exit Sub
+        handled.Remove(f)
+        RemoveHandler f.VisibleChanged, AddressOf Hidden
     End Sub
 
     Private Sub Respond(ByVal f As Form, ByVal fldText As FieldInfo)
@@ -50,7 +59,8 @@ Public Class Answers
             Dim buttons As MessageBoxButtons = CType(f.GetType.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)
             f.DialogResult = If(buttons = MessageBoxButtons.YesNo OrElse buttons = MessageBoxButtons.YesNoCancel, DialogResult.Yes, DialogResult.OK)
         Else
-            f.Close()
+            Dim cancel As Button = All(f).OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Cancel")
+            If cancel Is Nothing Then f.Close() Else cancel.PerformClick()
         End If
     End Sub
 

@@ -246,14 +246,20 @@ Public Class GridTests
         Return sPics
     End Function
 
+    ''' <summary>The running picture viewer, if any.</summary>
+    Private Shared Function ViewerProcess() As Process
+        Return Process.GetProcesses.FirstOrDefault(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").Contains("DisplayImage.exe"))
+    End Function
+
     ''' <summary>Waits for the picture viewer that the grid starts and closes it. Gives its window
     ''' title, found on the display, and its arguments.</summary>
     Private Shared Function Viewer(ByVal sTitle As String) As Task(Of String)
         Return Task.Run(Function()
                             Dim sWindow As String = Child.Window(sTitle)
-                            Dim p As Process = Process.GetProcesses.First(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").Contains("DisplayImage.exe"))
+                            Dim p As Process = ViewerProcess()
                             Dim aArgs As String() = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ControlChars.NullChar)
                             p.Kill()
+                            p.WaitForExit()
                             Return If(sWindow = "", "", sTitle) & " " & aArgs(Array.FindIndex(aArgs, Function(a) a.EndsWith("DisplayImage.exe")) + 1)
                         End Function)
     End Function
@@ -281,12 +287,105 @@ Public Class GridTests
                     seen.Add(Color.FromArgb(CellColor(grid, 0, 5, True)).Name)
                     Dim closer As Task(Of String) = Viewer("a.png \(40 x 30\)")
                     ClickCell(grid, 0, 5)
-                    seen.Add(closer.Result)
+                    seen.Add((ViewerProcess() Is Nothing) & " " & closer.Result)
+                    grid.mnuAllowMultiplePreviewImages.PerformClick()
+                    grid.mnuAutoSizePreviewImage.PerformClick()
+                    closer = Viewer("a.png \(40 x 30\)")
+                    ClickCell(grid, 0, 5)
+                    seen.Add((ViewerProcess() Is Nothing) & " " & closer.Result)
                 End Sub)
-            Assert.Equal({"ffff0000", "a.png \(40 x 30\) " & sPics & "/a.png~True"}, seen)
+            Assert.Equal({"ffff0000", "True a.png \(40 x 30\) " & sPics & "/a.png~True", "False a.png \(40 x 30\) " & sPics & "/a.png~False"}, seen)
             Assert.Equal("a.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT Picture FROM Customers WHERE CustomerID = 1"))
             frm.btnAdd.PerformClick()
             Assert.Equal({"6", "0", "0", "0", "0", "False", sPics & "/"}, Saved(sDir).Skip(21).Take(7))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AttachmentsOpenWithTheLauncherAndPreview()
+        Dim sDir As String = Install.Fresh()
+        Dim sPics As String = Pictures(sDir)
+        Dim sLauncher As String = Path.Combine(sDir, "launch.sh"), sLaunched As String = Path.Combine(sDir, "launched.txt")
+        File.WriteAllText(sLauncher, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & sLaunched & """" & vbLf)
+        Process.Start("chmod", "+x " & sLauncher).WaitForExit()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim seen As New List(Of String)
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 5)
+                    Browse(boxes, grid, sPics)
+                    grid.mnuSetAttachPath.PerformClick()
+                    boxes.Add("6")
+                    grid.mnuSetAttachField.PerformClick()
+                End Sub,
+                Sub(grid)
+                    boxes.Add(Path.Combine(sPics, "a.png"))
+                    ClickCell(grid, 0, 5)
+                    boxes.Add(sLauncher)
+                    grid.mnuSetAttachmenLauncher.PerformClick()
+                    ClickCell(grid, 0, 5)
+                    For i As Integer = 1 To 50
+                        If File.Exists(sLaunched) Then Exit For
+                        Threading.Thread.Sleep(100)
+                    Next
+                    seen.Add(File.ReadAllText(sLaunched).Trim)
+                    File.Delete(sLaunched)
+                    grid.mnuClearAttachmentLauncher.PerformClick()
+                    ClickCell(grid, 0, 5)
+                    grid.mnuAutoPreview.PerformClick()
+                    grid.mnuPreviewWinTopMost.PerformClick()
+                    Dim r As Rectangle = grid.Datagrid1.GetCellBounds(0, 5)
+                    GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0)})
+                    Dim pict As TrayDB.frmPicture = Application.OpenForms.OfType(Of TrayDB.frmPicture).Single
+                    seen.Add(pict.Text & " " & pict.Visible & " " & pict.TopMost)
+                    pict.Close()
+                    grid.btnUpdate.PerformClick()
+                End Sub)
+            Assert.Equal({sPics & "/a.png", sPics & "/a.png (40 x 30) True True"}, seen)
+            Threading.Thread.Sleep(1000)
+            Assert.False(File.Exists(sLaunched))
+            Assert.Equal("a.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT Picture FROM Customers WHERE CustomerID = 1"))
+            frm.btnAdd.PerformClick()
+            Assert.Equal({"6", String.Join(",", Enumerable.Repeat("", 5)) & "," & sPics & "/" & String.Join(",", Enumerable.Repeat("", 251))}, Saved(sDir).Skip(29).Take(2))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImportAddsRowsForFiles()
+        Dim sDir As String = Install.Fresh()
+        Dim sPics As String = Pictures(sDir)
+        File.Copy(Path.Combine(sPics, "a.png"), Path.Combine(sPics, "b.png"))
+        File.SetLastWriteTime(Path.Combine(sPics, "a.png"), New DateTime(2024, 3, 4, 5, 6, 7))
+        File.SetLastWriteTime(Path.Combine(sPics, "b.png"), New DateTime(2024, 3, 4, 5, 6, 8))
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
+            Dim aNew As String() = Nothing
+            Grids(frm, boxes,
+                Sub(grid)
+                    boxes.Add("2")
+                    grid.mnuAutoFillColumn.PerformClick()
+                    boxes.Add("6")
+                    grid.mnuDefaultImageColumn.PerformClick()
+                    grid.mnuAutoFillCurrentDate.PerformClick()
+                    boxes.Add(Path.Combine(sPics, "a.png"))
+                    grid.btnImportImage.PerformClick()
+                End Sub,
+                Sub(grid)
+                    Browse(boxes, grid, sPics)
+                    grid.mnuImportUsingFileName.PerformClick()
+                    Browse(boxes, grid, sPics)
+                    grid.mnuImportUsingDateTime.PerformClick()
+                    Dim dt As Data.DataTable = CType(grid.Datagrid1.DataSource, Data.DataSet).Tables("Customers")
+                    Dim nRows As Integer = dt.Rows.Count
+                    ClickCell(grid, nRows, 0)
+                    aNew = dt.Rows.Cast(Of Data.DataRow).Skip(nRows).Select(Function(r) r("Name").ToString & "|" & r("Active").ToString & "|" & CDate(r("Joined")).Date.Equals(Date.Today)).ToArray
+                End Sub)
+            Assert.Equal(2, boxes.Seen.Where(Function(s) s = "IMPORT IMAGES FROM FOLDER: 2 files imported.").Count)
+            Assert.Equal("a|a.png,a|a.png,b|b.png,20240304050607|a.png,20240304050608|b.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT group_concat(Name || '|' || Picture) FROM Customers WHERE CustomerID > 12 AND date(Joined) = date('now', 'localtime')"))
+            Assert.Equal({"|False|True"}, aNew)
             Install.ExitProgram(frm)
         End Using
     End Sub

@@ -17,6 +17,13 @@ Public Module Install
         TrayDB.sAppPath = ProgramFolder
         ' A new process starts with no licence fields set.
         TrayDB.dtFirstRunDate = Nothing : TrayDB.sMachineID = Nothing : TrayDB.bRegistered = False
+        ' Nor the grid settings of an earlier query, which a new query (Save As) does not all clear.
+        TrayDB.nPageSize = 0 : TrayDB.nColRecTitleFld = 0 : TrayDB.nColToolTipFld = 0 : TrayDB.nAutoFieldColumnNum = 0 : TrayDB.nDefaultImageColumnNum = 0
+        TrayDB.bGotoLastRecAutomatically = False : TrayDB.nGridRowHeight = 0 : TrayDB.nRow = 0 : TrayDB.bGoToLastRow = False
+        TrayDB.sImageFlds = Nothing : TrayDB.sImageFields = Nothing : TrayDB.sImagePath = Nothing : TrayDB.sMemoFlds = Nothing : TrayDB.sMemoFields = Nothing
+        TrayDB.sNoDupValFlds = Nothing : TrayDB.sAutoCompleteFlds = Nothing : TrayDB.sColNames = Nothing : TrayDB.sColumnNames = Nothing
+        TrayDB.sAttachFlds = Nothing : TrayDB.sAttachmentFields = Nothing : ReDim TrayDB.sColumnAprc(0)
+        TrayDB.sAttachmentEXE = Enumerable.Repeat("", 256).ToArray : TrayDB.sAttachmentPath = Enumerable.Repeat("", 256).ToArray
         Return sDir
     End Function
 
