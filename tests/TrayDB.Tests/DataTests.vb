@@ -20,7 +20,7 @@ Public Class DataTests
     End Function
 
     ''' <summary>Connects to the test server (PostgreSQL, loaded by .ci/run) as a new user does.</summary>
-    Private Shared Sub Connect(ByVal frm As TrayDB.frmMain, ByVal nEngine As Integer, ByVal sPassword As String)
+    Friend Shared Sub Connect(ByVal frm As TrayDB.frmMain, ByVal nEngine As Integer, ByVal sPassword As String)
         frm.cboJetEngines.SelectedIndex = nEngine
         Assert.Equal("Connect", frm.btnSelectDSN.Text)
         frm.cboServer.Text = "(local)"

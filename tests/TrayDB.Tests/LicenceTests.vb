@@ -13,7 +13,7 @@ Public Class LicenceTests
         Return sDir
     End Function
 
-    Private Shared Function Program(ByVal sConfigHome As String) As Child
+    Friend Shared Function Program(ByVal sConfigHome As String) As Child
         Return New Child(Install.ProgramFolder & "TrayDB", Install.ProgramFolder & "TrayDB.exe", "", sConfigHome)
     End Function
 

@@ -153,4 +153,56 @@ Public Class QueryTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ChangeServerRewritesServerQueriesAndRestarts()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            DataTests.Connect(frm, 0, "traydb")
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            boxes.Add("Server A")
+            frm.btnSaveAs.PerformClick()
+            frm.cboServer.Text = "localhost"
+            frm.btnSelectDSN.PerformClick()
+            boxes.Add("Server B")
+            frm.btnSaveAs.PerformClick()
+            frm.cboJetEngines.SelectedIndex = 2
+            boxes.Add(DataTests.SampleFile(sDir))
+            frm.btnSelectDSN.PerformClick()
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            boxes.Add("Access")
+            frm.btnSaveAs.PerformClick()
+            frm.mnuChangeServerFor1.PerformClick()
+            Assert.Contains("WARNING: This query does not have a SQL Server connection!", boxes.Seen)
+            frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Server A")
+            Install.ExitProgram(frm)
+        End Using
+        Dim aServers As String() = {"Server A", "Server B"}.Select(Function(q) File.ReadAllLines(Path.Combine(sDir, q & ".sql"))(6)).ToArray
+        Assert.Equal({"(local)", "localhost"}, aServers)
+        Dim sAccess As String = File.ReadAllText(Path.Combine(sDir, "Access.sql"))
+        ' At the next start For All Queries gives every server query the connection in the window.
+        Using p As Child = LicenceTests.Program(sDir)
+            Dim w As String = Child.Window("^Tray DB 2.2$")
+            Dim sz As Drawing.Size = Child.Size(w)
+            Child.Click(w, sz.Width \ 2, sz.Height - 20)
+            w = Child.Window("^Tray DB v")
+            Threading.Thread.Sleep(3000)
+            Child.Click(w, 80, 15)
+            Child.Click(w, 250, 114)
+            w = Child.Window("^WARNING!$")
+            sz = Child.Size(w)
+            ' Yes sits left of the centre of the box's bottom edge.
+            Child.Click(w, sz.Width \ 2 - 45, sz.Height - 20)
+            Assert.True(p.Ended(10))
+            Assert.NotEqual("", Child.Window("^Tray DB 2.2$"))
+            For Each x As Process In Process.GetProcesses.Where(Function(q) File.Exists("/proc/" & q.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & q.Id & "/cmdline").Contains("TrayDB.exe") AndAlso q.Id <> Process.GetCurrentProcess.Id)
+                x.Kill()
+            Next
+        End Using
+        Assert.Equal(1, {"Server A", "Server B"}.Select(Function(q) File.ReadAllLines(Path.Combine(sDir, q & ".sql"))(6)).Distinct.Count)
+        Assert.Equal(sAccess, File.ReadAllText(Path.Combine(sDir, "Access.sql")))
+    End Sub
+
 End Class
