@@ -104,4 +104,39 @@ Public Class LicenceTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ExpiredTrialOrOtherMachineShowRegisterAndEnd()
+        For Each c As Tuple(Of Integer, String, String) In {Tuple.Create(40, TrayDB.sGetMachineID, "^EXPIRED EVALUATION VERSION!$"), Tuple.Create(5, "another machine", "^UNAUTHORIZED USAGE! .ERROR #2.$")}
+            Using p As Child = Program(Trial(c.Item1, c.Item2))
+                Dim w As String = Child.Window(c.Item3)
+                Dim sz As Drawing.Size = Child.Size(w)
+                Child.Click(w, sz.Width \ 2, sz.Height - 20)
+                w = Child.Window("Evaluation days remain")
+                Threading.Thread.Sleep(2000)
+                ' Cancel, placed as the form lays it out at 646 x 387 and scaled with the window.
+                sz = Child.Size(w)
+                Child.Click(w, sz.Width * 604 \ 646, sz.Height * 357 \ 387)
+                Assert.True(p.Ended(10))
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SecondCopySaysActiveAndEnds()
+        Dim sDir As String = Trial(5, TrayDB.sGetMachineID)
+        Using first As Child = Program(sDir)
+            Dim w As String = Child.Window("^Tray DB 2.2$")
+            Dim sz As Drawing.Size = Child.Size(w)
+            Child.Click(w, sz.Width \ 2, sz.Height - 20)
+            Child.Window("^Tray DB v")
+            Using second As Child = Program(sDir)
+                w = Child.Window("^WARNING$")
+                sz = Child.Size(w)
+                Child.Click(w, sz.Width \ 2, sz.Height - 20)
+                Assert.True(second.Ended(10))
+            End Using
+            Assert.False(first.Proc.HasExited)
+        End Using
+    End Sub
+
 End Class
