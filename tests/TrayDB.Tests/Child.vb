@@ -63,7 +63,7 @@ Public Class Child
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Proc.HasExited Then Proc.Kill()
+        If Not Proc.HasExited Then Proc.Kill() : Proc.WaitForExit()
     End Sub
 
 End Class

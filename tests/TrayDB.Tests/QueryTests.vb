@@ -199,6 +199,11 @@ Public Class QueryTests
             Assert.NotEqual("", Child.Window("^Tray DB 2.2$"))
             For Each x As Process In Process.GetProcesses.Where(Function(q) File.Exists("/proc/" & q.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & q.Id & "/cmdline").Contains("TrayDB.exe") AndAlso q.Id <> Process.GetCurrentProcess.Id)
                 x.Kill()
+                ' It is gone once the system has reaped it; until then a copy started next would see it.
+                For i As Integer = 1 To 150
+                    If Not Directory.Exists("/proc/" & x.Id) Then Exit For
+                    Threading.Thread.Sleep(200)
+                Next
             Next
         End Using
         Assert.Equal(1, {"Server A", "Server B"}.Select(Function(q) File.ReadAllLines(Path.Combine(sDir, q & ".sql"))(6)).Distinct.Count)
