@@ -139,4 +139,27 @@ Public Class LicenceTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ContentsShowsTheHelpFile()
+        Install.Fresh()
+        ' As the start command does, the help viewer's stand-in is found on the path.
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Install.ProgramFolder & "../../../../../stubs") & ":" & sPath)
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            ' The menu waits for the viewer, so it is closed from the side once it shows.
+            Dim closer As Task(Of String) = Task.Run(Function()
+                                                         Dim w As String = Child.Window("/TrayDB.hlp$")
+                                                         For Each p As Process In Process.GetProcesses.Where(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").StartsWith("xmessage"))
+                                                             p.Kill()
+                                                         Next
+                                                         Return w
+                                                     End Function)
+            frm.mnuContentsToolStripMenuItem.PerformClick()
+            Assert.NotEqual("", closer.Result)
+            Install.ExitProgram(frm)
+        End Using
+        Environment.SetEnvironmentVariable("PATH", sPath)
+    End Sub
+
 End Class
