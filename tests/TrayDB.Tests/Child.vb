@@ -24,6 +24,11 @@ Public Class Child
         Return New Drawing.Size(CInt(shell("WIDTH")), CInt(shell("HEIGHT")))
     End Function
 
+    ''' <summary>The running processes with their command lines, arguments separated by NUL.</summary>
+    Public Shared Function Commands() As IEnumerable(Of KeyValuePair(Of Process, String))
+        Return Process.GetProcesses.Where(Function(p) File.Exists("/proc/" & p.Id & "/cmdline")).Select(Function(p) New KeyValuePair(Of Process, String)(p, File.ReadAllText("/proc/" & p.Id & "/cmdline"))).ToList
+    End Function
+
     Public Shared Sub Click(ByVal sWindow As String, ByVal x As Integer, ByVal y As Integer)
         Xdo("mousemove --window " & sWindow & " " & x & " " & y)
         Threading.Thread.Sleep(300)

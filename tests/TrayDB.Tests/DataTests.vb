@@ -30,8 +30,9 @@ Public Class DataTests
         frm.btnSelectDSN.PerformClick()
     End Sub
 
-    Friend Shared Sub Raise(ByVal ctl As Control, ByVal sEvent As String)
-        GetType(Control).GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {EventArgs.Empty})
+    ''' <summary>Raises a control's event as the user's action would, with its arguments or none.</summary>
+    Friend Shared Sub Raise(ByVal ctl As Control, ByVal sEvent As String, Optional ByVal e As EventArgs = Nothing)
+        GetType(Control).GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {If(e, EventArgs.Empty)})
     End Sub
 
     Friend Shared Function Sqlite(ByVal sFile As String, ByVal sSQL As String) As String
@@ -73,7 +74,7 @@ Public Class DataTests
             frm.cboTables.SelectedIndex = 0
             For Each c As Char In "cu"
                 Dim e As New KeyPressEventArgs(c)
-                GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.cboTables, {e})
+                Raise(frm.cboTables, "KeyPress", e)
             Next
             Assert.Equal("Customers", frm.cboTables.Text)
             Assert.Equal({"Open: "}, boxes.Seen)

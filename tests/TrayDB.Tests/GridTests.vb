@@ -1,6 +1,4 @@
 Imports System.Drawing
-Imports System.Reflection
-
 Public Class GridTests
 
     ''' <summary>Opens a sample copy, selects every Customers field and saves it as the new query
@@ -30,7 +28,7 @@ Public Class GridTests
         grid.Datagrid1.CurrentCell = New DataGridCell(nRow, nCol)
         Dim r As Rectangle = grid.Datagrid1.GetCellBounds(nRow, nCol)
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)
-        GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {e})
+        DataTests.Raise(grid.Datagrid1, "MouseUp", e)
     End Sub
 
     ''' <summary>Answers the next Font or Color dialog as a user does: picks the named entries of
@@ -44,7 +42,7 @@ Public Class GridTests
                             If f.Text = "Color" Then
                                 Dim rgb As TextBox() = ctls.OfType(Of TextBox).OrderByDescending(Function(t) t.Left).Take(3).OrderBy(Function(t) t.Top).ToArray
                                 For i As Integer = 0 To 2
-                                    GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(rgb(i), {New KeyPressEventArgs(sChoices(i)(0))})
+                                    DataTests.Raise(rgb(i), "KeyPress", New KeyPressEventArgs(sChoices(i)(0)))
                                     rgb(i).Text = sChoices(i)
                                 Next
                             Else
@@ -149,7 +147,7 @@ Public Class GridTests
                     ClickCell(grid, 1, 0)
                     seen.Add(grid.Datagrid1.CaptionText)
                     Dim r As Rectangle = grid.Datagrid1.GetCellBounds(2, 0)
-                    GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0)})
+                    DataTests.Raise(grid.Datagrid1, "MouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0))
                     seen.Add(grid.ToolTip1.GetToolTip(grid.Datagrid1))
                     boxes.Add("4")
                     grid.mnuPageSize.PerformClick()
@@ -248,7 +246,7 @@ Public Class GridTests
 
     ''' <summary>The running picture viewer, if any.</summary>
     Private Shared Function ViewerProcess() As Process
-        Return Process.GetProcesses.FirstOrDefault(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").Contains("DisplayImage.exe"))
+        Return Child.Commands.FirstOrDefault(Function(c) c.Value.Contains("DisplayImage.exe")).Key
     End Function
 
     ''' <summary>Waits for the picture viewer that the grid starts and closes it. Gives its window
@@ -256,8 +254,9 @@ Public Class GridTests
     Private Shared Function Viewer(ByVal sTitle As String) As Task(Of String)
         Return Task.Run(Function()
                             Dim sWindow As String = Child.Window(sTitle)
-                            Dim p As Process = ViewerProcess()
-                            Dim aArgs As String() = File.ReadAllText("/proc/" & p.Id & "/cmdline").Split(ControlChars.NullChar)
+                            Dim cmd As KeyValuePair(Of Process, String) = Child.Commands.First(Function(c) c.Value.Contains("DisplayImage.exe"))
+                            Dim p As Process = cmd.Key
+                            Dim aArgs As String() = cmd.Value.Split(ControlChars.NullChar)
                             p.Kill()
                             p.WaitForExit()
                             Return If(sWindow = "", "", sTitle) & " " & aArgs(Array.FindIndex(aArgs, Function(a) a.EndsWith("DisplayImage.exe")) + 1)
@@ -337,7 +336,7 @@ Public Class GridTests
                     grid.mnuAutoPreview.PerformClick()
                     grid.mnuPreviewWinTopMost.PerformClick()
                     Dim r As Rectangle = grid.Datagrid1.GetCellBounds(0, 5)
-                    GetType(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(grid.Datagrid1, {New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0)})
+                    DataTests.Raise(grid.Datagrid1, "MouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0))
                     Dim pict As TrayDB.frmPicture = Application.OpenForms.OfType(Of TrayDB.frmPicture).Single
                     seen.Add(pict.Text & " " & pict.Visible & " " & pict.TopMost)
                     pict.Close()

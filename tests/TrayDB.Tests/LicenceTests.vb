@@ -150,8 +150,8 @@ Public Class LicenceTests
             ' The menu waits for the viewer, so it is closed from the side once it shows.
             Dim closer As Task(Of String) = Task.Run(Function()
                                                          Dim w As String = Child.Window("/TrayDB.hlp$")
-                                                         For Each p As Process In Process.GetProcesses.Where(Function(x) File.Exists("/proc/" & x.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & x.Id & "/cmdline").StartsWith("xmessage"))
-                                                             p.Kill()
+                                                         For Each c As KeyValuePair(Of Process, String) In Child.Commands.Where(Function(x) x.Value.StartsWith("xmessage"))
+                                                             c.Key.Kill()
                                                          Next
                                                          Return w
                                                      End Function)

@@ -197,7 +197,7 @@ Public Class QueryTests
             Child.Click(w, sz.Width \ 2 - 45, sz.Height - 20)
             Assert.True(p.Ended(10))
             Assert.NotEqual("", Child.Window("^Tray DB 2.2$"))
-            For Each x As Process In Process.GetProcesses.Where(Function(q) File.Exists("/proc/" & q.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & q.Id & "/cmdline").Contains("TrayDB.exe") AndAlso q.Id <> Process.GetCurrentProcess.Id)
+            For Each x As Process In Child.Commands.Where(Function(c) c.Value.Contains("TrayDB.exe") AndAlso c.Key.Id <> Process.GetCurrentProcess.Id).Select(Function(c) c.Key)
                 x.Kill()
                 ' It is gone once the system has reaped it; until then a copy started next would see it.
                 For i As Integer = 1 To 150
