@@ -1,4 +1,5 @@
 Imports System.Drawing
+
 Public Class GridTests
 
     ''' <summary>Opens a sample copy, selects every Customers field and saves it as the new query
