@@ -29,6 +29,22 @@ Public Class Child
         Return Process.GetProcesses.Where(Function(p) File.Exists("/proc/" & p.Id & "/cmdline")).Select(Function(p) New KeyValuePair(Of Process, String)(p, File.ReadAllText("/proc/" & p.Id & "/cmdline"))).ToList
     End Function
 
+    ''' <summary>Makes sFile a program that writes the arguments it is started with to the file it returns.</summary>
+    Public Shared Function Recorder(ByVal sFile As String) As String
+        File.WriteAllText(sFile, "#!/bin/sh" & vbLf & "echo ""$@"" > ""$0.args""" & vbLf)
+        Run("chmod", "+x " & sFile)
+        Return sFile & ".args"
+    End Function
+
+    ''' <summary>What a Recorder wrote, waiting up to 5 seconds for it.</summary>
+    Public Shared Function Recorded(ByVal sArgs As String) As String
+        For i As Integer = 1 To 50
+            If File.Exists(sArgs) AndAlso File.ReadAllText(sArgs) <> "" Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return File.ReadAllText(sArgs).Trim
+    End Function
+
     Public Shared Sub Click(ByVal sWindow As String, ByVal x As Integer, ByVal y As Integer)
         Xdo("mousemove --window " & sWindow & " " & x & " " & y)
         Threading.Thread.Sleep(300)

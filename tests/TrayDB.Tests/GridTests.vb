@@ -306,9 +306,7 @@ Public Class GridTests
     Public Sub AttachmentsOpenWithTheLauncherAndPreview()
         Dim sDir As String = Install.Fresh()
         Dim sPics As String = Pictures(sDir)
-        Dim sLauncher As String = Path.Combine(sDir, "launch.sh"), sLaunched As String = Path.Combine(sDir, "launched.txt")
-        File.WriteAllText(sLauncher, "#!/bin/sh" & vbLf & "echo ""$1"" > """ & sLaunched & """" & vbLf)
-        Process.Start("chmod", "+x " & sLauncher).WaitForExit()
+        Dim sLauncher As String = Path.Combine(sDir, "launch.sh"), sLaunched As String = Child.Recorder(sLauncher)
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
             Dim seen As New List(Of String)
@@ -326,11 +324,7 @@ Public Class GridTests
                     boxes.Add(sLauncher)
                     grid.mnuSetAttachmenLauncher.PerformClick()
                     ClickCell(grid, 0, 5)
-                    For i As Integer = 1 To 50
-                        If File.Exists(sLaunched) Then Exit For
-                        Threading.Thread.Sleep(100)
-                    Next
-                    seen.Add(File.ReadAllText(sLaunched).Trim)
+                    seen.Add(Child.Recorded(sLaunched))
                     File.Delete(sLaunched)
                     grid.mnuClearAttachmentLauncher.PerformClick()
                     ClickCell(grid, 0, 5)

@@ -164,27 +164,19 @@ Public Class LicenceTests
 
     <Fact>
     Public Sub PurchaseHandsThePageToABrowserOrSaysThereIsNone()
-        Install.Fresh()
+        Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Install.Start(boxes)
             ' Mono hands a bare address to no default browser, and no Internet Explorer is here.
             frm.mnuPurchaseToolStripMenuItem.PerformClick()
             Assert.Contains("ERROR: Default web browser is not set or Internet Explorer is not installed on this computer.", boxes.Seen)
             ' A browser under the name the program tries next gets the page from the tray's Purchase.
-            Dim sDir As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
-            Directory.CreateDirectory(sDir)
-            File.WriteAllText(Path.Combine(sDir, "IEXPLORE.EXE"), "#!/bin/sh" & vbLf & "echo ""$@"" > ""$0.page""" & vbLf)
-            Process.Start("chmod", "+x " & Path.Combine(sDir, "IEXPLORE.EXE")).WaitForExit()
+            Dim sPage As String = Child.Recorder(Path.Combine(sDir, "IEXPLORE.EXE"))
             Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
             Environment.SetEnvironmentVariable("PATH", sDir & ":" & sPath)
             frm.ctmnuPurchase.PerformClick()
             Environment.SetEnvironmentVariable("PATH", sPath)
-            Dim sPage As String = Path.Combine(sDir, "IEXPLORE.EXE.page")
-            For i As Integer = 1 To 100
-                If File.Exists(sPage) AndAlso File.ReadAllText(sPage) <> "" Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.Equal("www.vendor.example/traydb.html", File.ReadAllText(sPage).Trim)
+            Assert.Equal("www.vendor.example/traydb.html", Child.Recorded(sPage))
             Assert.Single(boxes.Seen.Where(Function(s) s.StartsWith("ERROR")))
             Install.ExitProgram(frm)
         End Using
