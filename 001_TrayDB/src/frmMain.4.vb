@@ -254,8 +254,8 @@ Partial Public Class frmMain
             ' A typed server name is added to the dropdown once and then selected.
             If (cboServer.Items.Contains(cboServer.Text) = False) And (cboServer.Text <> vbNullString) Then
                 cboServer.Items.Add(cboServer.Text)
-                cboServer.SelectedIndex = cboServer.Items.IndexOf(cboServer.Text)
             End If
+            cboServer.SelectedIndex = cboServer.Items.IndexOf(cboServer.Text)
             If cboJetEngines.SelectedIndex = 0 Then
                 sConnectString = "Provider=SQLOLEDB;Server=" & cboServer.Text & ";Initial Catalog=" & txtDB.Text & ";Persist Security Info=True;User ID=" & txtUserName.Text & ";PWD=" & txtPassword.Text
             Else

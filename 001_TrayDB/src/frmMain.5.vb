@@ -169,6 +169,9 @@ Partial Public Class frmMain
 
                     Exit Function
                 End If
+                ' bOpenDB names the first table when the query's own is not in the database; the
+                ' query's table is kept so that SelectedFields warns of it.
+                sPrimaryTable = sTmp
 
                 ' !!IMPORTANT!! Load cboTables with LAST table name used
                 bClick = False
@@ -618,8 +621,9 @@ Partial Public Class frmMain
                     Text = sWindowTitle
                     Exit Sub
                 End If
+            Else
+                PopulateFields()
             End If
-            PopulateFields()
 
         Else
             'If JET selected

@@ -41,8 +41,9 @@ Partial Public Class frmMain
         Dim I As Integer
 
         ' Added 03/16/2006 allowing for multi- de-selection of fields
-        For I = 0 To lstSelectedFields.SelectedItems.Count - 1
-            lstSelectedFields.Items.RemoveAt(lstSelectedFields.SelectedIndex)
+        Dim aSelected() As Object = lstSelectedFields.SelectedItems.Cast(Of Object).ToArray
+        For I = 0 To aSelected.Length - 1
+            lstSelectedFields.Items.Remove(aSelected(I))
         Next
 
         lblSelectedFields.Text = String.Format("Selected Fields ({0}) ->", lstSelectedFields.Items.Count)

@@ -486,7 +486,7 @@ Partial Public Class frmMain
 
     Private Sub ReStart()
         Dim sAppName As String = Diagnostics.Process.GetCurrentProcess.MainModule.ModuleName
-        Dim sAppFq As String = Application.StartupPath & "\" & sAppName
+        Dim sAppFq As String = Application.StartupPath & Path.DirectorySeparatorChar & sAppName
         ' A new copy is started from the startup folder and End then stops this process at once,
         ' so no form closing handlers run.
         Dim p As Process = Process.Start(sAppFq)

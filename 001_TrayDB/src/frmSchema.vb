@@ -19,7 +19,7 @@ Public Class frmSchema
             trvSchema.Nodes.Add(New TreeNode(CType(arrSCA(nCount)(0), String)))
             Node = trvSchema.Nodes(nCount)
             For nBranch = 1 To arrSCA(nCount).getlength(0) - 1
-                Node.Nodes.Insert(Math.Min(nCount, Node.Nodes.Count), New TreeNode(CType(arrSCA(nCount)(nBranch), String)))
+                Node.Nodes.Insert(nBranch - 1, New TreeNode(CType(arrSCA(nCount)(nBranch), String)))
             Next
         Next
 

@@ -23,7 +23,8 @@ Public Class DataTests
     Friend Shared Sub Connect(ByVal frm As TrayDB.frmMain, ByVal nEngine As Integer, ByVal sPassword As String)
         frm.cboJetEngines.SelectedIndex = nEngine
         Assert.Equal("Connect", frm.btnSelectDSN.Text)
-        frm.cboServer.Text = "(local)"
+        ' Typed into the box's own text field, as a user types it, which selects no listed item.
+        CType(GetType(ComboBox).GetField("textbox_ctrl", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm.cboServer), TextBox).Text = "(local)"
         frm.txtDB.Text = "traydb"
         frm.txtUserName.Text = "traydb"
         frm.txtPassword.Text = sPassword
@@ -84,9 +85,9 @@ Public Class DataTests
 
     <Fact>
     Public Sub ConnectToSqlServerAddsServerOrShowsError()
-        Install.Fresh()
+        Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
-            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, SampleFile(sDir))
             For Each nEngine As Integer In {0, 1}
                 Connect(frm, nEngine, "traydb")
                 Assert.Equal("TABLES (2)", frm.lblTables.Text)
@@ -94,8 +95,15 @@ Public Class DataTests
                 Assert.Equal("CityID", frm.lstAvailableFields.Text)
                 Assert.Equal({"(local)"}, frm.cboServer.Items.Cast(Of String))
             Next
+            ' The server typed again, already in the list, is the one the query keeps.
+            frm.btnSelectAll.PerformClick()
+            boxes.Add("Cities")
+            frm.btnSaveAs.PerformClick()
+            Assert.Equal("(local)", File.ReadAllLines(Path.Combine(sDir, "Cities.sql"))(6))
             Connect(frm, 0, "wrong")
-            Assert.Contains(boxes.Seen, Function(s) s.StartsWith("ERROR (bOpenDB #4): ") AndAlso s.Contains("password"))
+            Assert.Equal({"ERROR (bOpenDB #4)"}, boxes.Seen.Where(Function(s) s.StartsWith("ERROR")).Select(Function(s) s.Split(":"c)(0)))
+            Assert.Contains("password", boxes.Seen.Last)
+            Assert.True(frm.Visible)
             Install.ExitProgram(frm)
         End Using
     End Sub
@@ -117,12 +125,13 @@ Public Class DataTests
             Assert.Equal({"Joined", "Name"}, frm.lstSelectedFields.Items.Cast(Of String))
             frm.btnDown.PerformClick()
             Assert.Equal({"Name", "Joined"}, frm.lstSelectedFields.Items.Cast(Of String))
-            frm.lstSelectedFields.ClearSelected()
-            frm.lstSelectedFields.SelectedIndex = 0
-            frm.btnDeselect.PerformClick()
-            Assert.Equal({"Joined"}, frm.lstSelectedFields.Items.Cast(Of String))
             frm.btnSelectAll.PerformClick()
             Assert.Equal("Selected Fields (6) ->", frm.lblSelectedFields.Text)
+            frm.lstSelectedFields.ClearSelected()
+            frm.lstSelectedFields.SetSelected(2, True)
+            frm.lstSelectedFields.SetSelected(4, True)
+            frm.btnDeselect.PerformClick()
+            Assert.Equal({"Name", "Joined", "Active", "Picture"}, frm.lstSelectedFields.Items.Cast(Of String))
             frm.btnDeselectAll.PerformClick()
             Assert.Equal(0, frm.lstSelectedFields.Items.Count)
             frm.lstAvailableFields.SelectedIndex = 3
@@ -164,8 +173,13 @@ Public Class DataTests
             Assert.Equal("CityID -> [Cities].CityID.{CityName}", frm.lstSelectedFields.Items(4))
             Assert.Contains("DISPLAY NAME: Select Field To Display.", boxes.Seen)
             frm.lstSelectedFields.SelectedIndex = 1
-            boxes.Handler = Schema("Customers", "CustomerID", "Name")
+            Dim pick As Func(Of Form, Boolean) = Schema("Customers", "CustomerID", "Name"), aFields As String() = Nothing
+            boxes.Handler = Function(f)
+                                If TypeOf f Is TrayDB.frmSchema Then aFields = CType(f, TrayDB.frmSchema).trvSchema.Nodes(1).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray
+                                Return pick(f)
+                            End Function
             Raise(frm.lstSelectedFields, "DoubleClick")
+            Assert.Equal({"CustomerID", "Name", "Joined", "Active", "CityID", "Picture"}, aFields)
             Assert.Equal("Name", frm.lstSelectedFields.Items(1))
             Assert.Contains("WARNING: Cannot link to the same table!", boxes.Seen)
             Install.ExitProgram(frm)

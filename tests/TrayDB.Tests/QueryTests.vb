@@ -66,6 +66,13 @@ Public Class QueryTests
             frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Empty")
             DataTests.Raise(frm.lstQueries, "Click")
             Assert.Contains(boxes.Seen, Function(s) s.StartsWith("EMPTY QUERY FILE! (bLoadQuery): "))
+            ' A query whose table is no longer in the database is named in a warning.
+            DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "ALTER TABLE Customers RENAME TO Clients")
+            frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Active customers")
+            DataTests.Raise(frm.lstQueries, "Click")
+            Assert.Contains("WARNING: Query ""Active customers"" contains table ""Customers"" which is not in the current database!", boxes.Seen)
+            Assert.Equal(0, frm.lstSelectedFields.Items.Count)
+            Assert.True(frm.Visible)
             Install.ExitProgram(frm)
         End Using
     End Sub
@@ -182,8 +189,9 @@ Public Class QueryTests
         Dim aServers As String() = {"Server A", "Server B"}.Select(Function(q) File.ReadAllLines(Path.Combine(sDir, q & ".sql"))(6)).ToArray
         Assert.Equal({"(local)", "localhost"}, aServers)
         Dim sAccess As String = File.ReadAllText(Path.Combine(sDir, "Access.sql"))
-        ' At the next start For All Queries gives every server query the connection in the window.
-        Using p As Child = LicenceTests.Program(sDir)
+        ' At the next start, by Mono, For All Queries gives every server query the connection in the
+        ' window; the new copy starts while another Mono program runs.
+        Using p As New Child("mono", Install.ProgramFolder & "TrayDB.exe", "", sDir), other As New Child("mono", Install.ProgramFolder & "DisplayImage.exe", """missing~True""", sDir)
             Dim w As String = Child.Window("^Tray DB 2.2$")
             Dim sz As Drawing.Size = Child.Size(w)
             Child.Click(w, sz.Width \ 2, sz.Height - 20)
