@@ -178,6 +178,8 @@ Partial Public Class frmMain
 
         ' Obtain max field count 
         ReDim Preserve sColumnNames(lstSelectedFields.Items.Count)
+        ' One column appearance a field, also for a query that was never saved or loaded.
+        ReDim Preserve sColumnAprc(lstSelectedFields.Items.Count - 1)
 
         Dim sLookupTables() As String
         Dim LicGen As New ActivateAssembly

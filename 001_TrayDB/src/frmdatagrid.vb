@@ -793,7 +793,8 @@ Public Class frmDataGrid
                             ' frmDataGrid_Load reads them back.
                             For i As Int32 = 0 To nColumnCount - 1
 
-                                sw.WriteLine(TblStyle.GridColumnStyles(i).Width)
+                                ' The sort column, hidden by a width of 0, keeps the width it had.
+                                sw.WriteLine(If(sField(i) = sSortField And TblStyle.GridColumnStyles(i).Width = 0, nColumnWidth(i), TblStyle.GridColumnStyles(i).Width))
 
                             Next
 
@@ -1062,15 +1063,17 @@ Public Class frmDataGrid
             MessageBox.Show("Page # must be in the range [1," & lPageCount.ToString & "]", "WARNING", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
+        ' The last page holds only the rows that remain, as btnLast_Click takes them.
+        Dim nTop As Int32 = Math.Min(nPageSize, lRecCount - nPageSize * (n - 1))
         Try
             If sFilter = "N" Or sFilter = "" Then
                 ' Page n is found in three steps: take the first nPageSize * n values in ascending
                 ' order, keep the top nPageSize of those in descending order, then re-sort the
                 ' rows ascending. Page 3 at 20 rows per page takes the first 60, keeps rows 41 to
                 ' 60 and shows them in order.
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] IN (SELECT TOP {7} [{8}] FROM [{9}] ORDER BY [{10}]) ORDER BY [{11}] DESC) ORDER BY [{12}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, nPageSize * n, sSortField, sPrimaryTable, sSortField, sSortField, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] IN (SELECT TOP {7} [{8}] FROM [{9}] ORDER BY [{10}]) ORDER BY [{11}] DESC) ORDER BY [{12}]", sSelectedFields, sPrimaryTable, sSortField, nTop, sSortField, sPrimaryTable, sSortField, nPageSize * n, sSortField, sPrimaryTable, sSortField, sSortField, sSortField)
             Else
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE {6} AND [{7}] IN (SELECT TOP {8} [{9}] FROM [{10}] ORDER BY [{11}]) ORDER BY [{12}] DESC) ORDER BY [{13}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sFilter, sSortField, nPageSize * n, sSortField, sPrimaryTable, sSortField, sSortField, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE ({6}) AND [{7}] IN (SELECT TOP {8} [{9}] FROM [{10}] WHERE ({6}) ORDER BY [{11}]) ORDER BY [{12}] DESC) ORDER BY [{13}]", sSelectedFields, sPrimaryTable, sSortField, nTop, sSortField, sPrimaryTable, sFilter, sSortField, nPageSize * n, sSortField, sPrimaryTable, sSortField, sSortField, sSortField)
 
             End If
             DisplayPage(n, sSQL)
@@ -1653,7 +1656,7 @@ Public Class frmDataGrid
 
         For i As Int32 = 0 To ds.Tables(sPrimaryTable).Rows.Count - 1
             Dim dr As DataRow = ds.Tables(sPrimaryTable).Rows(i)
-            sTmp = CStr(dr.Item(cboField.Items.Item(cboField.SelectedIndex)))
+            sTmp = dr.Item(cboField.Items.Item(cboField.SelectedIndex)).ToString
             ' Index 0 is "Start of Field"; any other index searches anywhere in the value.
             If cboConditional.SelectedIndex = 0 Then 'start of field
                 If sTmp.ToLower.StartsWith(txtSelectFilter.Text.ToLower) Then
@@ -1818,7 +1821,7 @@ Public Class frmDataGrid
     ''' <summary>
     ''' Adds one row per file in the chosen folder. nType 1 fills the auto-fill column with the file
     ''' name without extension; nType 2 uses the file's last-write time formatted as
-    ''' "yyyyMMddhhmmss". All rows go to the database in a single oda.Update after the loop.
+    ''' "yyyyMMddHHmmss". All rows go to the database in a single oda.Update after the loop.
     ''' </summary>
     Private Sub ImportFolders(ByVal nType As Byte)
 
@@ -1857,7 +1860,7 @@ Public Class frmDataGrid
                     If nType = 2 Then
 
                         oNewFile = New System.IO.FileInfo(sNewFileName)
-                        Dim sDateTime As String = Format(oNewFile.LastWriteTime, "yyyyMMddhhmmss")
+                        Dim sDateTime As String = Format(oNewFile.LastWriteTime, "yyyyMMddHHmmss")
                         sNewFileName = sImportPath & sDateTime
                     End If
 

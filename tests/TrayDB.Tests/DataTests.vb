@@ -234,10 +234,20 @@ Public Class DataTests
                                       grid.txtPageNum.Text = "4" : grid.btnGoto.PerformClick()
                                       grid.mnuShowSQL.PerformClick()
                                   End Sub)
-                Assert.Equal({" [12 records] of 3", "1,2,3,4,5", "6,7,8,9,10", "11,12", "6,7,8,9,10", "1,2,3,4,5", "8,9,10,11,12"}, pages)
+                Assert.Equal({" [12 records] of 3", "1,2,3,4,5", "6,7,8,9,10", "11,12", "6,7,8,9,10", "1,2,3,4,5", "11,12"}, pages)
                 Assert.Contains("WARNING: Please enter a page number!", boxes.Seen)
                 Assert.Contains("WARNING: Page # must be in the range [1,3]", boxes.Seen)
             Next
+            ' With an OR filter, Go to Page reaches the rows that Last and First reach.
+            frm.chkUseFilter.Checked = True
+            frm.txtCurrentFilter.Text = "[CityID] = 1 OR [CityID] = 3"
+            Dim filtered As New List(Of String)
+            Query(frm, boxes, Sub(grid)
+                                  grid.btnLast.PerformClick() : filtered.Add(Page(grid))
+                                  grid.txtPageNum.Text = "2" : grid.btnGoto.PerformClick() : filtered.Add(Page(grid))
+                                  grid.txtPageNum.Text = "1" : grid.btnGoto.PerformClick() : filtered.Add(Page(grid))
+                              End Sub)
+            Assert.Equal({"9,10,12", "9,10,12", "1,3,4,6,7"}, filtered)
             Install.ExitProgram(frm)
         End Using
     End Sub
@@ -281,20 +291,26 @@ Public Class DataTests
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = CustomersWithLookup(boxes, sDir)
+            Sqlite(Path.Combine(sDir, "Samples.MDB"), "UPDATE Customers SET Picture = 'd.png' WHERE CustomerID = 4")
             frm.chkUseFilter.Checked = True
             frm.txtCurrentFilter.Text = "[Active] = True"
-            Dim sTitle As String = Nothing, nRow As Integer, aLookup() As String = Nothing
+            Dim sTitle As String = Nothing, nRow As Integer, aLookup() As String = Nothing, sAfterEmpty As String = Nothing
             Query(frm, boxes, Sub(grid)
                                   sTitle = grid.Text & grid.lblRecords.Text
                                   grid.cboField.SelectedIndex = 1
                                   grid.cboConditional.SelectedIndex = 1
                                   grid.txtSelectFilter.Text = "gre"
                                   nRow = grid.Datagrid1.CurrentRowIndex
+                                  ' Empty cells come before the match in the Picture column.
+                                  grid.cboField.SelectedIndex = 5
+                                  grid.txtSelectFilter.Text = "d"
+                                  sAfterEmpty = grid.Datagrid1.CurrentRowIndex & grid.Text & grid.txtSelectFilter.Enabled
                                   Dim col As DataGridTextBoxColumn = CType(grid.Datagrid1.TableStyles(0).GridColumnStyles(4), DataGridTextBoxColumn)
                                   aLookup = col.TextBox.AutoCompleteCustomSource.Cast(Of String).ToArray
                               End Sub)
             Assert.Equal(" [8 records] of 2", sTitle)
             Assert.Equal(4, nRow)
+            Assert.Equal("2 [8 records]True", sAfterEmpty)
             Assert.Equal({"3", "2", "1"}, aLookup)
             Install.ExitProgram(frm)
         End Using

@@ -123,6 +123,30 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub FontOnANewQueryIsDrawnAndSaved()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = DataTests.OpenAccess(boxes, DataTests.SampleFile(sDir))
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            Dim nColor As Integer
+            Grids(frm, boxes,
+                Sub(grid)
+                    ClickCell(grid, 0, 1)
+                    Choose(boxes, "DejaVu Serif", "Bold", "12", "Red")
+                    grid.mnuFontName.PerformClick()
+                End Sub,
+                Sub(grid) nColor = CellColor(grid, 0, 1))
+            ' A font comes with a yellow background until one is chosen.
+            Assert.Equal(Color.Yellow.ToArgb, nColor)
+            boxes.Add("Grid")
+            frm.btnSaveAs.PerformClick()
+            Assert.Contains("Name|DejaVu Serif,12,1," & Color.Red.ToArgb & ",-256", Saved(sDir))
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OptionsSetPagingTitleAndTooltip()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
@@ -135,6 +159,7 @@ Public Class GridTests
                     grid.mnuHideSortField.PerformClick()
                 End Sub,
                 Sub(grid)
+                    seen.Add(grid.Datagrid1.TableStyles(0).GridColumnStyles(0).Width.ToString)
                     boxes.Add("4")
                     grid.mnuPageSize.PerformClick()
                 End Sub,
@@ -154,7 +179,7 @@ Public Class GridTests
                     grid.mnuPageSize.PerformClick()
                 End Sub,
                 Sub(grid) seen.Add(DataTests.Page(grid)))
-            Assert.Equal({"0", " of 3:1,2,3,4", "Bob Brown", "Carol Clark", "9,10,11,12"}, seen)
+            Assert.Equal({"0", "100", " of 3:1,2,3,4", "Bob Brown", "Carol Clark", "9,10,11,12"}, seen)
             frm.btnAdd.PerformClick()
             Assert.Equal({"4", "", "1", "1", "0", "0", "True"}, Saved(sDir).Skip(20).Take(7))
             Install.ExitProgram(frm)
@@ -353,7 +378,7 @@ Public Class GridTests
         Dim sPics As String = Pictures(sDir)
         File.Copy(Path.Combine(sPics, "a.png"), Path.Combine(sPics, "b.png"))
         File.SetLastWriteTime(Path.Combine(sPics, "a.png"), New DateTime(2024, 3, 4, 5, 6, 7))
-        File.SetLastWriteTime(Path.Combine(sPics, "b.png"), New DateTime(2024, 3, 4, 5, 6, 8))
+        File.SetLastWriteTime(Path.Combine(sPics, "b.png"), New DateTime(2024, 3, 4, 17, 6, 7))
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Customers(boxes, sDir)
             Dim aNew As String() = Nothing
@@ -378,7 +403,7 @@ Public Class GridTests
                     aNew = dt.Rows.Cast(Of Data.DataRow).Skip(nRows).Select(Function(r) r("Name").ToString & "|" & r("Active").ToString & "|" & CDate(r("Joined")).Date.Equals(Date.Today)).ToArray
                 End Sub)
             Assert.Equal(2, boxes.Seen.Where(Function(s) s = "IMPORT IMAGES FROM FOLDER: 2 files imported.").Count)
-            Assert.Equal("a|a.png,a|a.png,b|b.png,20240304050607|a.png,20240304050608|b.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT group_concat(Name || '|' || Picture) FROM Customers WHERE CustomerID > 12 AND date(Joined) = date('now', 'localtime')"))
+            Assert.Equal("a|a.png,a|a.png,b|b.png,20240304050607|a.png,20240304170607|b.png", DataTests.Sqlite(Path.Combine(sDir, "Samples.MDB"), "SELECT group_concat(Name || '|' || Picture) FROM Customers WHERE CustomerID > 12 AND date(Joined) = date('now', 'localtime')"))
             Assert.Equal({"|False|True"}, aNew)
             Install.ExitProgram(frm)
         End Using
