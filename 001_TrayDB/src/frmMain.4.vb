@@ -64,6 +64,8 @@ Partial Public Class frmMain
         If hshAppSettings.Item("FirstRun") = vbNullString Then
             InitializeAllSettings()
             SaveRegInfo()
+            ' The first start begins the 30-day evaluation.
+            nDaysRemain = 30
         Else
             GetRegInfo()
         End If
@@ -418,6 +420,9 @@ Partial Public Class frmMain
             hshAppSettings.Item("Main_QueryIndex") = CInt(lstQueries.SelectedIndex)
             bClick = True
             SaveConfig()
+            ' The tray icon goes with the program; left to the finalizer, Mono's icon can keep the
+            ' process from ending.
+            NotifyIcon1.Dispose()
             e.Cancel = False
         Else
             e.Cancel = True

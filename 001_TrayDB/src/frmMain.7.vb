@@ -387,7 +387,7 @@ Partial Public Class frmMain
         LaunchWebBrowser("www.vendor.example/traydb.html")
     End Sub
 
-    Private Sub mnuRegisterToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRegisterToolStripMenuItem.Click
+    Private Sub mnuRegisterToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuRegisterToolStripMenuItem.Click, ctmnuRegister.Click
         EnterRegistrationID()
     End Sub
 

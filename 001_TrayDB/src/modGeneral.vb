@@ -87,15 +87,16 @@ Public Module modGeneral
 
     ''' <summary>
     ''' Writes the licence record as one encrypted line: first-run date, program name, version,
-    ''' customer, licence and machine ID, joined by a backtick. Fields not yet set take this run's
-    ''' values.
+    ''' customer, licence and machine ID, joined by a backtick, and keeps the line as sInitialRegLine.
+    ''' Fields not yet set take this run's values.
     ''' </summary>
     Public Sub SaveRegInfo()
         If dtFirstRunDate = Nothing Then dtFirstRunDate = Date.Today
         If sMachineID = "" Then sMachineID = sGetMachineID()
         Dim sName As String = If(sProgName, sProgramName)
         Dim sRecord As String = String.Join("`", New String() {dtFirstRunDate.ToString("yyyy-MM-dd"), sName, sVersion, sCustomerName, sLicenseNumber, sMachineID})
-        File.WriteAllText(sRegFile, Encrypt(sRecord) & vbCrLf)
+        sInitialRegLine = Encrypt(sRecord)
+        File.WriteAllText(sRegFile, sInitialRegLine & vbCrLf)
     End Sub
 
     Private Function Encrypt(ByVal sText As String) As String

@@ -31,9 +31,10 @@ Public Class DataTests
         frm.btnSelectDSN.PerformClick()
     End Sub
 
-    ''' <summary>Raises a control's event as the user's action would, with its arguments or none.</summary>
-    Friend Shared Sub Raise(ByVal ctl As Control, ByVal sEvent As String, Optional ByVal e As EventArgs = Nothing)
-        GetType(Control).GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {If(e, EventArgs.Empty)})
+    ''' <summary>Raises the event of a control or the tray icon as the user's action would, with its arguments or none.</summary>
+    Friend Shared Sub Raise(ByVal ctl As Object, ByVal sEvent As String, Optional ByVal e As EventArgs = Nothing)
+        Dim t As Type = If(TypeOf ctl Is Control, GetType(Control), ctl.GetType)
+        t.GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {If(e, EventArgs.Empty)})
     End Sub
 
     Friend Shared Function Sqlite(ByVal sFile As String, ByVal sSQL As String) As String

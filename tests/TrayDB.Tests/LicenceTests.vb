@@ -147,16 +147,18 @@ Public Class LicenceTests
         Environment.SetEnvironmentVariable("PATH", Path.GetFullPath(Install.ProgramFolder & "../../../../../stubs") & ":" & sPath)
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Install.Start(boxes)
-            ' The menu waits for the viewer, so it is closed from the side once it shows.
-            Dim closer As Task(Of String) = Task.Run(Function()
-                                                         Dim w As String = Child.Window("/TrayDB.hlp$")
-                                                         For Each c As KeyValuePair(Of Process, String) In Child.Commands.Where(Function(x) x.Value.StartsWith("xmessage"))
-                                                             c.Key.Kill()
-                                                         Next
-                                                         Return w
-                                                     End Function)
-            frm.mnuContentsToolStripMenuItem.PerformClick()
-            Assert.NotEqual("", closer.Result)
+            For Each item As Object In {frm.mnuContentsToolStripMenuItem, frm.ctmnuContents}
+                ' The menu waits for the viewer, so it is closed from the side once it shows.
+                Dim closer As Task(Of String) = Task.Run(Function()
+                                                             Dim w As String = Child.Window("/TrayDB.hlp$")
+                                                             For Each c As KeyValuePair(Of Process, String) In Child.Commands.Where(Function(x) x.Value.StartsWith("xmessage"))
+                                                                 c.Key.Kill()
+                                                             Next
+                                                             Return w
+                                                         End Function)
+                CallByName(item, "PerformClick", CallType.Method)
+                Assert.NotEqual("", closer.Result)
+            Next
             Install.ExitProgram(frm)
         End Using
         Environment.SetEnvironmentVariable("PATH", sPath)

@@ -142,7 +142,8 @@ Public Class QueryTests
             Dim frm As TrayDB.frmMain = Install.Start(boxes)
             frm.btnDone.PerformClick()
             Assert.False(frm.Visible)
-            frm.Visible = True
+            DataTests.Raise(frm.NotifyIcon1, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+            Assert.True(frm.Visible)
             frm.Close()
             Assert.False(frm.Visible)
             Assert.False(frm.IsDisposed)

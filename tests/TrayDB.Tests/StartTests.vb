@@ -9,9 +9,21 @@ Public Class StartTests
             Assert.Equal({"SQL Server 2005", "SQL Server 2000", "Access 2000/2003"}, frm.cboJetEngines.Items.Cast(Of Object).Select(Function(o) o.ToString))
             Assert.Equal("SQL Server 2000", frm.cboJetEngines.Text)
             Assert.Empty(boxes.Seen)
+            ' Register, from the Help menu and from the tray, shows the trial record just written.
+            Dim shown As New List(Of String)
+            boxes.Handler = Function(f)
+                                If Not TypeOf f Is TrayDB.Register Then Return False
+                                Dim reg As TrayDB.Register = CType(f, TrayDB.Register)
+                                shown.Add(reg.Text & "|" & reg.txtEvaluationID.Text)
+                                reg.btnQuit.PerformClick()
+                                Return True
+                            End Function
+            frm.mnuRegisterToolStripMenuItem.PerformClick()
+            frm.ctmnuRegister.PerformClick()
+            Dim sEntry As String = "[Tray DB 2.2]  Evaluation days remain: 30|" & File.ReadAllLines(Path.Combine(sDir, "TrayDB.sys"))(0)
+            Assert.Equal({sEntry, sEntry}, shown)
             Install.ExitProgram(frm)
         End Using
-        Assert.NotEqual("", File.ReadAllText(Path.Combine(sDir, "TrayDB.sys")))
 
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Install.Start(boxes)
