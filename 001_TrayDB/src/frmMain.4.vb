@@ -420,9 +420,6 @@ Partial Public Class frmMain
             hshAppSettings.Item("Main_QueryIndex") = CInt(lstQueries.SelectedIndex)
             bClick = True
             SaveConfig()
-            ' The tray icon goes with the program; left to the finalizer, Mono's icon can keep the
-            ' process from ending.
-            NotifyIcon1.Dispose()
             e.Cancel = False
         Else
             e.Cancel = True

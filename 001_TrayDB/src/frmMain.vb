@@ -131,6 +131,9 @@ Partial Public Class frmMain
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        ' The tray icon goes with the process, also on End; left to the finalizer, Mono's docked
+        ' icon keeps the process from ending.
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() NotifyIcon1.Dispose()
 
         ' The process name that GetProcessesByName matches is the executable's file name without
         ' its extension, so the name is taken from the main module and its extension is stripped
