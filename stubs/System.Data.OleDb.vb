@@ -2,7 +2,9 @@
 ' is not Windows, it takes the place of the framework's classes and hands the work to served
 ' engines: "Microsoft.Jet.OLEDB.4.0" opens the Access file as an SQLite database through
 ' Mono.Data.Sqlite, and "SQLOLEDB" a PostgreSQL server through Npgsql. Only the members TrayDB
-' calls are here; the OLE DB dialect its SQL uses is turned into the engine's.
+' calls are here; the OLE DB dialect its SQL uses is turned into the engine's. An Access file's
+' database password is the one row of its table MSysPassword, left out of the Tables rowset as Jet
+' leaves out its MSys system tables.
 Imports System.Data.Common
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
@@ -58,6 +60,14 @@ Namespace Global.System.Data.OleDb
                 ' Raised as the provider raises it: a COM error with OLE DB's E_FAIL.
                 Throw New Runtime.InteropServices.COMException(ex.Message, &H80004005)
             End Try
+            If Not bServer AndAlso Query("SELECT name FROM sqlite_master WHERE type = 'table' AND name = @t", "MSysPassword").Rows.Count > 0 Then
+                ' A file with a database password opens only with that password; else it stays closed.
+                If Query("SELECT Password FROM MSysPassword", Nothing).Rows(0)(0).ToString <> CStr(Value(csb, "Jet OLEDB:Database Password")) Then
+                    Inner.Close()
+                    Inner = Nothing
+                    Throw New Runtime.InteropServices.COMException("Not a valid password.", &H80004005)
+                End If
+            End If
         End Sub
 
         Private Shared Function Value(ByVal csb As DbConnectionStringBuilder, ByVal sKey As String) As Object
@@ -82,7 +92,7 @@ Namespace Global.System.Data.OleDb
             Dim sSQL As String
             If schema = OleDbSchemaGuid.Tables Then
                 sSQL = If(bServer, "SELECT table_name AS ""TABLE_NAME"" FROM information_schema.tables WHERE table_schema = 'dbo' AND table_type = 'BASE TABLE' ORDER BY table_name",
-                    "SELECT name AS TABLE_NAME FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite%' ORDER BY name")
+                    "SELECT name AS TABLE_NAME FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite%' AND name NOT LIKE 'MSys%' ORDER BY name")
                 Return Query(sSQL, Nothing)
             End If
             Dim dtColumns As DataTable

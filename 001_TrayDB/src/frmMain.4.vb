@@ -317,6 +317,7 @@ Partial Public Class frmMain
                         Me.Text = "BUSY: Opening connection (" & sConnectString & ")"
                         Application.DoEvents()
                         olecn.Open()
+                        sConnectString = olecn.ConnectionString
                     End If
                 Catch exError As Exception
                     'DISPLAY OTHER ERROR MESSAGE BOXES FROM THE SECOND TRY BLOCK

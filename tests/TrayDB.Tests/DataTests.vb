@@ -110,6 +110,39 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub AccessFileWithPasswordAsksForIt()
+        Dim sDir As String = Install.Fresh()
+        Dim sFile As String = SampleFile(sDir)
+        Sqlite(sFile, "CREATE TABLE MSysPassword (Password TEXT); INSERT INTO MSysPassword VALUES ('secret');")
+        Using boxes As New Answers
+            ' Typed into the password window and OK pressed, or Cancel pressed while this is Nothing.
+            Dim sTyped As String = Nothing
+            boxes.Handler = Function(f)
+                                If Not TypeOf f Is TrayDB.frmEnterPassword OrElse sTyped Is Nothing Then Return False
+                                CType(f, TrayDB.frmEnterPassword).txtPassword.Text = sTyped
+                                CType(f, TrayDB.frmEnterPassword).btnOK.PerformClick()
+                                Return True
+                            End Function
+            Dim frm As TrayDB.frmMain = OpenAccess(boxes, sFile)
+            Assert.Equal({"Open: ", "ENTER DATABASE PASSWORD: "}, boxes.Seen)
+            Assert.True(frm.Visible)
+            For Each sTyped In {"wrong", "secret"}
+                boxes.Add(sFile)
+                frm.btnSelectDSN.PerformClick()
+            Next
+            Assert.Equal("ERROR (bOpenDB #3): Not a valid password.", boxes.Seen(4))
+            Assert.Equal(7, boxes.Seen.Count)
+            Assert.Equal({"Cities", "Customers"}, frm.cboTables.Items.Cast(Of String))
+            frm.cboTables.SelectedIndex = 1
+            frm.btnSelectAll.PerformClick()
+            Dim sRows As String = Nothing
+            Query(frm, boxes, Sub(grid) sRows = Page(grid))
+            Assert.Equal("1,2,3,4,5", sRows)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FieldButtonsMoveFields()
         Dim sDir As String = Install.Fresh()
         Using boxes As New Answers
