@@ -39,6 +39,8 @@ Partial Public Class frmMain
         ' Saved queries are the .sql files in the per-user ApplicationData folder, the same folder
         ' that holds the config and licence files.
         fiscAllSQLFiles = dirAppData.GetFiles("*.sql")
+        ' Listed by name, as Windows lists a folder, so that Main_QueryIndex finds the same query.
+        Array.Sort(fiscAllSQLFiles, Function(a As FileInfo, b As FileInfo) String.Compare(a.Name, b.Name, StringComparison.OrdinalIgnoreCase))
 
         For Each fiIndividualFiles In fiscAllSQLFiles
             sTableName = Path.GetFileNameWithoutExtension(fiIndividualFiles.Name)

@@ -84,12 +84,20 @@ Public Class QueryTests
             Dim frm As TrayDB.frmMain = Prepared(boxes, sDir)
             boxes.Add("Active customers")
             frm.btnSaveAs.PerformClick()
+            frm.chkUseFilter.Checked = False
+            boxes.Add("All customers")
+            frm.btnSaveAs.PerformClick()
+            ' The query clicked last, listed here before the one saved after it, as by name.
+            frm.lstQueries.SelectedIndex = 0
+            DataTests.Raise(frm.lstQueries, "Click")
             Install.ExitProgram(frm)
         End Using
         Using boxes As New Answers
             Dim frm As TrayDB.frmMain = Install.Start(boxes)
             Assert.True(frm.mnuAutoLoadLastQueryToolStripMenuItem.Checked)
+            Assert.Equal({"Active customers", "All customers"}, frm.lstQueries.Items.Cast(Of String))
             Assert.Equal(6, frm.lstSelectedFields.Items.Count)
+            Assert.True(frm.chkUseFilter.Checked)
             frm.mnuAutoLoadLastQueryToolStripMenuItem.PerformClick()
             Install.ExitProgram(frm)
         End Using
