@@ -49,7 +49,10 @@ Public Class Answers
             FirstTextBox(f).Text = CStr(reply)
             f.DialogResult = DialogResult.OK
         ElseIf TypeOf reply Is String Then
-            ' A file dialog: the name goes into its editable combo box, then Open or Save.
+            ' A file dialog: the name goes into its editable combo box, then Open or Save. Mono's
+            ' dialog draws thumbnails of the pictures it lists on a thread that waits for this one
+            ' while it holds the lock that Open takes, so they are let finish first.
+            For i As Integer = 1 To 20 : Application.DoEvents() : Threading.Thread.Sleep(25) : Next
             Dim cbo As ComboBox = All(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
             cbo.Text = CStr(reply)
             All(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()
