@@ -265,7 +265,7 @@ Partial Public Class frmMain
             Else
                 sConnectString = "Provider=" & sJetEngine & ";Initial Catalog=" & txtDB.Text & ";Data Source=" & cboServer.Text & ";UID=" & txtUserName.Text & ";PWD=" & txtPassword.Text
             End If
-            sWindowTitle = "Tray DB v." & sVersion & " [" & sConnectString & "]"
+            sWindowTitle = "Tray DB v." & sVersion & " [" & sShownConnectString() & "]"
             Me.Text = sWindowTitle
         Else
             sConnectString = "Provider=" & sJetEngine & ";Data Source=" & sDB
@@ -282,7 +282,7 @@ Partial Public Class frmMain
                     l1 = srt.Length
                     l2 = sConnectString.Length
                     lX = CInt(IIf(l1 < l2, l1, l2))
-                    Me.Text = "BUSY: Closing connection (" & sConnectString & ")"
+                    Me.Text = "BUSY: Closing connection (" & sShownConnectString() & ")"
                     Application.DoEvents()
                     olecn.Close()
                 Catch exAll As Exception
@@ -291,7 +291,7 @@ Partial Public Class frmMain
             End If
         End If
         Try
-            Me.Text = "BUSY: Opening connection (" & sConnectString & ")"
+            Me.Text = "BUSY: Opening connection (" & sShownConnectString() & ")"
             Application.DoEvents()
             ' A new connection is created only when there is none or the old one is closed; an
             ' open one is reused as is.
@@ -316,7 +316,7 @@ Partial Public Class frmMain
                     End If
                     If olecn.State = ConnectionState.Closed Then
                         olecn.ConnectionString = "Provider=" & sJetEngine & "; Data Source=" & sDB & ";Jet OLEDB:Database Password=" & sEnteredPWD
-                        Me.Text = "BUSY: Opening connection (" & sConnectString & ")"
+                        Me.Text = "BUSY: Opening connection (" & sShownConnectString() & ")"
                         Application.DoEvents()
                         olecn.Open()
                         sConnectString = olecn.ConnectionString
@@ -329,9 +329,9 @@ Partial Public Class frmMain
                 End Try
             Else
                 Me.Cursor = Cursors.Default
-                ' Error number 5 shows the connection string rather than the error text.
+                ' Error number 5 shows the masked connection string rather than the error text.
                 If Err.Number = 5 Then
-                    MessageBox.Show(sConnectString, "ERROR CONNECTING TO DATABASE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(sShownConnectString(), "ERROR CONNECTING TO DATABASE", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
                     MessageBox.Show(Err.Description, "ERROR (bOpenDB #4)", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
@@ -373,6 +373,10 @@ Partial Public Class frmMain
         bClick = True
         Me.Cursor = Cursors.Default
         Me.Text = sWindowTitle
+    End Function
+    ''' <summary>The connection string as the window shows it, with the typed password masked.</summary>
+    Private Function sShownConnectString() As String
+        Return Replace(sConnectString, ";PWD=" & txtPassword.Text, ";PWD=*****")
     End Function
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Me.Visible = False

@@ -45,7 +45,7 @@ Partial Public Class frmMain
                 ' The retry matches on message text, so it only triggers when the framework
                 ' message begins with this wording.
                 If ex.Message.StartsWith("The process cannot access the file") Then
-                    fs.Close()
+                    If Not fs Is Nothing Then fs.Close()
                     fs = New FileStream(sSelectedFields, FileMode.Open)
 
                 Else
@@ -142,7 +142,7 @@ Partial Public Class frmMain
 
                 'Move to the next line
                 sTmp = sRead.ReadLine()
-                txtPassword.Text = sTmp
+                txtPassword.Text = sUnprotectPassword(sTmp)
 
                 'Move to the next line
                 sTmp = sRead.ReadLine()
@@ -435,12 +435,14 @@ Partial Public Class frmMain
                 hshDataType.Item(dSelectedTbl.Rows(a).Item("COLUMN_NAME").ToString) = dSelectedTbl.Rows(a).Item("DATA_TYPE").ToString
             Next
 
-            ' Get a table's PRIMARY field.
+            ' Get a table's PRIMARY field. GetPrimaryKey sets bClick to True, so its value is
+            ' taken first.
+            Dim bUserChange As Boolean = bClick
             GetPrimaryKey()
 
             ' The table index is stored only for user-driven changes, not while a query is being
             ' loaded.
-            If bClick Then hshAppSettings.Item("Main_SelectedTableIndex") = cboTables.SelectedIndex
+            If bUserChange Then hshAppSettings.Item("Main_SelectedTableIndex") = cboTables.SelectedIndex
 
         Catch myErr As Exception
             MessageBox.Show(Err.Description, "ERROR (PopulateFields)", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -539,9 +541,12 @@ Partial Public Class frmMain
             ' Select a PRIMARY COLUMN from first DataTale 
             If cboJetEngines.SelectedIndex < 2 Then
                 ' Column 3 of the Primary_Keys schema is COLUMN_NAME. Only the first row is read,
-                ' so a multi-column key yields just its first column.
+                ' so a multi-column key yields just its first column. A table with no key keeps
+                ' none, and the button is disabled, as for Access.
                 Dim tblPrimaryKey As DataTable = olecn.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Primary_Keys, New Object() {txtDB.Text, "dbo", cboTables.Items(cboTables.SelectedIndex)})
-                sPrimaryKey = tblPrimaryKey.Rows(0).Item(3).ToString
+                sPrimaryKey = Nothing
+                If tblPrimaryKey.Rows.Count > 0 Then sPrimaryKey = tblPrimaryKey.Rows(0).Item(3).ToString
+                btnGetPrimaryKey.Enabled = sPrimaryKey IsNot Nothing
 
             Else
 
@@ -582,8 +587,6 @@ Partial Public Class frmMain
 
         Catch ex As Exception
 
-            ' The ODBC branch has no inner handler, so a table without a primary key ends here and
-            ' is ignored.
             If ex.Message.ToLower.StartsWith("there is no row at position 0") Then
                 'This is not a reason to be alarmed.
             Else
@@ -637,7 +640,7 @@ Partial Public Class frmMain
 
                 If bOpenDB(OpenFileDialog1.FileName) Then
                     ' Folder and file are stored only after a successful open.
-                    hshAppSettings.Item("Main_DBFolder") = OpenFileDialog1.InitialDirectory
+                    hshAppSettings.Item("Main_DBFolder") = Path.GetDirectoryName(OpenFileDialog1.FileName)
                     hshAppSettings.Item("Main_DBFile") = OpenFileDialog1.FileName
 
                     'Reset flags

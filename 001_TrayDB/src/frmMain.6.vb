@@ -528,7 +528,7 @@ Partial Public Class frmMain
         objWriter.WriteLine(cboJetEngines.SelectedIndex)
         ' 03/14/2006 only save SQL Server settings if ODBC server is selected
         If cboJetEngines.SelectedIndex < 2 Then
-            objWriter.WriteLine(cboServer.Items(cboServer.SelectedIndex))
+            objWriter.WriteLine(cboServer.Text)
             objWriter.WriteLine(txtDB.Text)
         Else
             objWriter.WriteLine("") 'replace cboServer
@@ -536,9 +536,9 @@ Partial Public Class frmMain
         End If
 
         objWriter.WriteLine(txtUserName.Text)
-        objWriter.WriteLine(txtPassword.Text)
+        objWriter.WriteLine(sProtectPassword(txtPassword.Text))
 
-        objWriter.WriteLine(cboTables.Items(cboTables.SelectedIndex))
+        objWriter.WriteLine(cboTables.Text)
 
         ' grab number of columns 2/5/2006
         objWriter.WriteLine(lstSelectedFields.Items.Count)

@@ -25,6 +25,8 @@ Partial Public Class frmMain
             ' lookup value from the combo box is used as it is.
             sFilter = sFilter.Replace("'", "''")
         Else
+            ' A lookup that found no rows leaves nothing to pick.
+            If cboSelectFilter.SelectedIndex = -1 Then MessageBox.Show("Please select a value!", "WARNING", MessageBoxButtons.OK, MessageBoxIcon.Exclamation) : Exit Sub
             sFilter = cboSelectFilter.Items(cboSelectFilter.SelectedIndex).itemdata
         End If
 
@@ -429,7 +431,7 @@ Partial Public Class frmMain
                 aList(6) = cboServer.Text
                 aList(7) = txtDB.Text
                 aList(8) = txtUserName.Text
-                aList(9) = txtPassword.Text
+                aList(9) = sProtectPassword(txtPassword.Text)
                 swFs = File.CreateText(sDirFQ)
                 For i As Integer = 0 To aList.Count - 1
                     swFs.WriteLine(aList(i))
@@ -471,7 +473,7 @@ Partial Public Class frmMain
             aList(6) = cboServer.Text
             aList(7) = txtDB.Text
             aList(8) = txtUserName.Text
-            aList(9) = txtPassword.Text
+            aList(9) = sProtectPassword(txtPassword.Text)
             swFs = File.CreateText(sDirFQ)
             For i As Integer = 0 To aList.Count - 1
                 swFs.WriteLine(aList(i))

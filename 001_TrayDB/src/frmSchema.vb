@@ -39,6 +39,8 @@ Public Class frmSchema
         Else
             Me.Top = CInt(Convert.ToInt16([sTop]))
         End If
+        If sWidth <> "" Then Me.Width = CInt(Convert.ToInt16(sWidth))
+        If sHeight <> "" Then Me.Height = CInt(Convert.ToInt16(sHeight))
     End Sub
 
     Private Sub trvSchema_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvSchema.AfterSelect

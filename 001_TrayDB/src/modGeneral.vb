@@ -128,6 +128,20 @@ Public Module modGeneral
         End Try
     End Function
 
+    ''' <summary>A saved query's password, as this user's system protection (DPAPI) keeps it.</summary>
+    Public Function sProtectPassword(ByVal sPassword As String) As String
+        Return Convert.ToBase64String(ProtectedData.Protect(Encoding.UTF8.GetBytes(sPassword), Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>A saved query's password back; a line saved in clear text is the password as it is.</summary>
+    Public Function sUnprotectPassword(ByVal sSaved As String) As String
+        Try
+            Return Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(sSaved), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            Return sSaved
+        End Try
+    End Function
+
     ''' <summary>An ID of this machine: its name and, where the system keeps one, its machine-id.</summary>
     Public Function sGetMachineID() As String
         Dim sID As String = Environment.MachineName

@@ -37,6 +37,13 @@ Public Class DataTests
         t.GetMethod("On" & sEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctl, {If(e, EventArgs.Empty)})
     End Sub
 
+    ''' <summary>Runs SQL on the test server as its owner.</summary>
+    Friend Shared Sub Server(ByVal sSQL As String)
+        Dim psi As New ProcessStartInfo("psql", "-q -h localhost -U traydb traydb -c """ & sSQL & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("PGPASSWORD") = "traydb"
+        Process.Start(psi).WaitForExit()
+    End Sub
+
     Friend Shared Function Sqlite(ByVal sFile As String, ByVal sSQL As String) As String
         Dim psi As New ProcessStartInfo("sqlite3", """" & sFile & """ """ & sSQL.Replace("""", "\""") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p As Process = Process.Start(psi)
@@ -95,16 +102,34 @@ Public Class DataTests
                 Assert.Equal("FIELDS (2)", frm.lblFields.Text)
                 Assert.Equal("CityID", frm.lstAvailableFields.Text)
                 Assert.Equal({"(local)"}, frm.cboServer.Items.Cast(Of String))
+                Assert.EndsWith(";PWD=*****]", frm.Text)
             Next
-            ' The server typed again, already in the list, is the one the query keeps.
+            ' The server typed again, already in the list, is the one the query keeps, and the
+            ' password is not kept as it was typed.
             frm.btnSelectAll.PerformClick()
             boxes.Add("Cities")
             frm.btnSaveAs.PerformClick()
-            Assert.Equal("(local)", File.ReadAllLines(Path.Combine(sDir, "Cities.sql"))(6))
+            Dim aSaved As String() = File.ReadAllLines(Path.Combine(sDir, "Cities.sql"))
+            Assert.Equal("(local)", aSaved(6))
+            Assert.NotEqual("traydb", aSaved(9))
+            ' A table with no primary key has none to get.
+            Server("CREATE TABLE dbo.notes (note VARCHAR(50))")
+            Try
+                Connect(frm, 0, "traydb")
+                frm.cboTables.SelectedIndex = frm.cboTables.Items.IndexOf("notes")
+                Assert.False(frm.btnGetPrimaryKey.Enabled)
+            Finally
+                Server("DROP TABLE dbo.notes")
+            End Try
             Connect(frm, 0, "wrong")
             Assert.Equal({"ERROR (bOpenDB #4)"}, boxes.Seen.Where(Function(s) s.StartsWith("ERROR")).Select(Function(s) s.Split(":"c)(0)))
             Assert.Contains("password", boxes.Seen.Last)
             Assert.True(frm.Visible)
+            ' The saved query connects with its password again.
+            frm.lstQueries.SelectedIndex = frm.lstQueries.Items.IndexOf("Cities")
+            Raise(frm.lstQueries, "Click")
+            Assert.Equal("traydb", frm.txtPassword.Text)
+            Assert.Equal("TABLES (2)", frm.lblTables.Text)
             Install.ExitProgram(frm)
         End Using
     End Sub
@@ -241,6 +266,14 @@ Public Class DataTests
             frm.btnAddCriteria.PerformClick()
             Assert.Equal("[Name] LIKE 'A%' OR [CityID] = 3", frm.txtCurrentFilter.Text)
             frm.btnClearFilter.PerformClick()
+            Assert.Equal("", frm.txtCurrentFilter.Text)
+            ' A lookup that finds no rows gives nothing to add.
+            Sqlite(Path.Combine(sDir, "Samples.MDB"), "UPDATE Customers SET CityID = 9")
+            frm.cboField.SelectedIndex = 1
+            frm.cboField.SelectedIndex = 4
+            Assert.Equal(0, frm.cboSelectFilter.Items.Count)
+            frm.btnAddCriteria.PerformClick()
+            Assert.Equal("WARNING: Please select a value!", boxes.Seen.Last)
             Assert.Equal("", frm.txtCurrentFilter.Text)
             Install.ExitProgram(frm)
         End Using
