@@ -779,7 +779,6 @@ Public Class frmDataGrid
                             nDataGridWindowsHeight = Me.Height
 
 
-                            ' The connection is closed here only on this save path.
                             ocn.Close()
                             ocn.Dispose()
 
@@ -808,6 +807,8 @@ Public Class frmDataGrid
                 End If
             End If
         End If
+        ' The connection is closed on every way out; a preview of the SQL never opened one.
+        If Not ocn Is Nothing Then ocn.Dispose()
 
 
     End Sub
@@ -969,25 +970,25 @@ Public Class frmDataGrid
             ' The literal form follows the sort field's type code: 129 and 130 are quoted, 7 is
             ' wrapped in #...#, 135 is quoted, and anything else is inserted bare as a number.
             If dt = "129" OrElse dt = "130" Then 'character
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sPrimaryField, nPageSize, sPrimaryField, sPrimaryTable, sPrimaryField, s, sSortField, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sSortField, sSortField)
             ElseIf dt = "7" Then 'date time
                 sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < #{7}# ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sSortField, sSortField)
             ElseIf dt = "135" Then 'timestamp
                 sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sSortField, sSortField)
             Else
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < {7} ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sPrimaryField, nPageSize, sPrimaryField, sPrimaryTable, sPrimaryField, s, sSortField, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE [{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < {7} ORDER BY [{8}] DESC) ORDER BY [{9}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sSortField, sSortField)
             End If
         Else
 
             Dim dt As Object = FieldDataType(sSortField)
             If dt = "129" OrElse dt = "130" Then 'character
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sPrimaryField, nPageSize, sPrimaryField, sPrimaryTable, sPrimaryField, s, sFilter, sSortField, sFilter, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sFilter, sSortField, sFilter, sSortField)
             ElseIf dt = "7" Then 'date time
                 sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < #{7}# AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sFilter, sSortField, sFilter, sSortField)
             ElseIf dt = "135" Then 'timestamp
                 sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < '{7}' AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sFilter, sSortField, sFilter, sSortField)
             Else
-                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < {7} AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sPrimaryField, nPageSize, sPrimaryField, sPrimaryTable, sPrimaryField, s, sFilter, sSortField, sFilter, sSortField)
+                sSQL = String.Format("SELECT {0} FROM [{1}] WHERE ([{2}] IN (SELECT TOP {3} [{4}] FROM [{5}] WHERE [{6}] < {7} AND ({8}) ORDER BY [{9}] DESC)) AND ({10}) ORDER BY [{11}]", sSelectedFields, sPrimaryTable, sSortField, nPageSize, sSortField, sPrimaryTable, sSortField, s, sFilter, sSortField, sFilter, sSortField)
             End If
 
         End If
@@ -1339,11 +1340,13 @@ Public Class frmDataGrid
             sImgField = InputBox("Column numbers to set as image colums?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable image columns)", "SET IMAGE COLUMNS", sImageFlds)
 
         End If
-        sImageFlds = sImgField
-        sImageFields = ParseLine(sImageFlds, ",")
+        If sImgField <> "" Then
+            sImageFlds = sImgField
+            sImageFields = ParseLine(sImageFlds, ",")
 
-        bRestartGrid = True
-        Me.Close()
+            bRestartGrid = True
+            Me.Close()
+        End If
 
     End Sub
 
@@ -1453,14 +1456,15 @@ Public Class frmDataGrid
 
     Private Sub mnuSetMemoFields_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetMemoFields.Click
         Dim sMemoFld As String
+        ' The current column is offered added to the list, which changes only on OK.
         If sMemoFlds Is Nothing Or sMemoFlds = "" Then
-            sMemoFlds = (nCol + 1).ToString
+            sMemoFld = (nCol + 1).ToString
 
         Else
-            sMemoFlds &= "," & (nCol + 1).ToString
+            sMemoFld = sMemoFlds & "," & (nCol + 1).ToString
         End If
 
-        sMemoFld = InputBox("Column numbers to set as memo colums?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable memo columns)", "SET MEMO COLUMNS", sMemoFlds)
+        sMemoFld = InputBox("Column numbers to set as memo colums?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable memo columns)", "SET MEMO COLUMNS", sMemoFld)
         If sMemoFld <> "" Then
 
             sMemoFlds = sMemoFld
@@ -1473,13 +1477,13 @@ Public Class frmDataGrid
     Private Sub mnuEnableAutoComplete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEnableAutoComplete.Click
         Dim sAutoCompFlds As String
         If sAutoCompleteFlds Is Nothing Or sAutoCompleteFlds = "" Then
-            sAutoCompleteFlds = (nCol + 1).ToString
+            sAutoCompFlds = (nCol + 1).ToString
 
         Else
-            sAutoCompleteFlds &= "," & (nCol + 1).ToString
+            sAutoCompFlds = sAutoCompleteFlds & "," & (nCol + 1).ToString
         End If
 
-        sAutoCompFlds = InputBox("Enable auto-complete on column numbers?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable auto-complete)" & vbNewLine & "WARNING: Enable auto-complete on tables with large number of records will significantly affect performance!", "SET MEMO COLUMNS", sAutoCompleteFlds)
+        sAutoCompFlds = InputBox("Enable auto-complete on column numbers?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable auto-complete)" & vbNewLine & "WARNING: Enable auto-complete on tables with large number of records will significantly affect performance!", "SET MEMO COLUMNS", sAutoCompFlds)
         If sAutoCompFlds <> "" Then
             sAutoCompleteFlds = sAutoCompFlds
             sAutoCompleteFields = ParseLine(sAutoCompleteFlds, ",")
@@ -1515,10 +1519,10 @@ Public Class frmDataGrid
 
     Private Sub mnuSetAttachField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSetAttachField.Click
         Dim sAttchField As String
-        If sAttachFlds <> "" Then
+        If sAttachFlds = "" Then
             sAttchField = InputBox("Column numbers to set as attachment fields?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable image columns)", "SET ATTACHMENT COLUMNS", CType(nCol + 1, String))
         Else
-            sAttchField = InputBox("Column numbers to set as attachment fields?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable image columns)", "SET ATTACHMENT COLUMNS", sImageFlds)
+            sAttchField = InputBox("Column numbers to set as attachment fields?" & vbNewLine & "(Use , for multiple columns; Use 0 to disable image columns)", "SET ATTACHMENT COLUMNS", sAttachFlds)
 
         End If
         If sAttchField <> "" Then
@@ -1748,7 +1752,8 @@ Public Class frmDataGrid
             Try
                 Dim bindingManager As BindingManagerBase = Me.BindingContext(.DataSource, .DataMember)
                 If HitTestResult.Row < bindingManager.Count Then
-                    If HitTestResult.Type = DataGrid.HitTestType.Cell AndAlso HitTestResult.Row <> nHitRow Then
+                    ' A tooltip column of -1 (disabled) shows no tooltip.
+                    If HitTestResult.Type = DataGrid.HitTestType.Cell AndAlso HitTestResult.Row <> nHitRow AndAlso nColToolTipFld >= 0 Then
                         If Not ToolTip1 Is Nothing Then
                             If ToolTip1.Active Then
                                 ToolTip1.Active = False
@@ -1921,6 +1926,7 @@ Public Class frmDataGrid
 
 
         End If
+        Me.Cursor = Cursors.Default
 
     End Sub
 

@@ -314,7 +314,18 @@ Public Class DataTests
                                   grid.txtPageNum.Text = "2" : grid.btnGoto.PerformClick() : filtered.Add(Page(grid))
                                   grid.txtPageNum.Text = "1" : grid.btnGoto.PerformClick() : filtered.Add(Page(grid))
                               End Sub)
-            Assert.Equal({"9,10,12", "9,10,12", "1,3,4,6,7"}, filtered)
+            ' With a lookup field first, Previous pages by that field.
+            frm.lstSelectedFields.SelectedIndex = 4
+            boxes.Handler = Schema("Cities", "CityID", "CityName")
+            Raise(frm.lstSelectedFields, "DoubleClick")
+            For i As Integer = 1 To 4
+                frm.btnUp.PerformClick()
+            Next
+            Query(frm, boxes, Sub(grid)
+                                  grid.btnLast.PerformClick()
+                                  grid.btnPrevious.PerformClick() : filtered.Add(Page(grid))
+                              End Sub)
+            Assert.Equal({"9,10,12", "9,10,12", "1,3,4,6,7", "1,1,1,1"}, filtered)
             Install.ExitProgram(frm)
         End Using
     End Sub

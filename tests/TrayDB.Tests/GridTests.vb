@@ -353,9 +353,14 @@ Public Class GridTests
                     File.Delete(sLaunched)
                     grid.mnuClearAttachmentLauncher.PerformClick()
                     ClickCell(grid, 0, 5)
+                    ' The pointer comes from another row, and the preview shows with the tooltip off.
+                    Dim r As Rectangle = grid.Datagrid1.GetCellBounds(1, 0)
+                    DataTests.Raise(grid.Datagrid1, "MouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0))
+                    boxes.Add("0")
+                    grid.mnuEnableToolTipInColumn.PerformClick()
                     grid.mnuAutoPreview.PerformClick()
                     grid.mnuPreviewWinTopMost.PerformClick()
-                    Dim r As Rectangle = grid.Datagrid1.GetCellBounds(0, 5)
+                    r = grid.Datagrid1.GetCellBounds(0, 5)
                     DataTests.Raise(grid.Datagrid1, "MouseMove", New MouseEventArgs(MouseButtons.None, 0, r.X + 2, r.Y + 2, 0))
                     Dim pict As TrayDB.frmPicture = Application.OpenForms.OfType(Of TrayDB.frmPicture).Single
                     seen.Add(pict.Text & " " & pict.Visible & " " & pict.TopMost)
