@@ -63,7 +63,15 @@ Public Class frmPicture
     ''#######################
     Private Sub Original_Size()
         Dim bm1 As Bitmap
-        picPreview.Image = Image.FromFile(sImageFile)
+        ' As in the fitted view, a file that is gone or not a picture closes only this window.
+        Try
+            If Not picPreview.Image Is Nothing Then picPreview.Image.Dispose()
+            picPreview.Image = Image.FromFile(sImageFile)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
+            Exit Sub
+        End Try
         bm1 = New Bitmap(picPreview.Image)
         ' The window is 100 pixels larger than the image each way, and the image is centred in the
         ' client area.
@@ -73,6 +81,7 @@ Public Class frmPicture
         picPreview.Height = bm1.Height
         picPreview.Left = 0.5 * (ClientSize.Width - picPreview.Width)
         picPreview.Top = 0.5 * (ClientSize.Height - picPreview.Height)
+        bm1.Dispose()
     End Sub
     ''SUB: ThumbnailInFrame()
     ''#######################
@@ -100,11 +109,13 @@ Public Class frmPicture
         '---work arround Picturebox memory bug.
         If File.Exists(sImageFile) = True Then
             Try
+                If Not picOriginal.Image Is Nothing Then picOriginal.Image.Dispose()
                 picOriginal.Image = System.Drawing.Image.FromFile(sImageFile)
             Catch ex As Exception
-                ' End stops the whole application, not only this window.
+                ' Only this window closes, not the whole application.
                 MessageBox.Show(ex.Message, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                End
+                Me.Close()
+                Exit Sub
             End Try
         Else
             ' When the file is missing the window closes and returns before any bitmap is read.
@@ -141,11 +152,18 @@ Public Class frmPicture
         End If
 
         ' The thumbnail is drawn at exactly the box size, so CenterImage shows it whole.
+        ' A minimised or very small window leaves no room to draw in; the Resize that enlarges
+        ' it draws again.
+        If nThumbWidth = 0 Or nThumbHeight = 0 Then bm1.Dispose() : Exit Sub
         bm = New Bitmap(nThumbWidth, nThumbHeight)
         g = Graphics.FromImage(bm)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
         g.DrawImage(bm1, 0, 0, nThumbWidth, nThumbHeight)
+        ' The picture shown before, also the one the grid loads on each hover, is let go.
+        If Not picDest.Image Is Nothing Then picDest.Image.Dispose()
         picDest.Image = bm
+        g.Dispose()
+        bm1.Dispose()
         bm = Nothing
         g = Nothing
     End Sub

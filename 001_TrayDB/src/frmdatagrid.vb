@@ -1780,7 +1780,9 @@ Public Class frmDataGrid
                             Me.Cursor = Cursors.WaitCursor
 
                             Dim sImgFile As String = Datagrid1(HitTestResult.Row, HitTestResult.Column).ToString
+                            Dim imgShown As Image = PICT.picPreview.Image
                             PICT.picPreview.Image = Image.FromFile(sAttachmentPath(HitTestResult.Column) & sImgFile)
+                            If Not imgShown Is Nothing Then imgShown.Dispose()
                             PICT.IMAGE_FILE = sAttachmentPath(HitTestResult.Column) & sImgFile
                             PICT.AUTO_FIT = True
                             PICT.bResize = True

@@ -182,12 +182,19 @@ Public Class Main
       picPreview.Top = 0.5 * (ClientSize.Height - picPreview.Height)
     End If
 
+    ' A minimised or very small window leaves no room to draw in; the Resize that enlarges it
+    ' draws again.
+    If nThumbWidth = 0 Or nThumbHeight = 0 Then BmSource.Dispose() : Return
     bm = New Bitmap(nThumbWidth, nThumbHeight)
     Dim gm As Graphics = Graphics.FromImage(bm)
 
     gm.InterpolationMode = CType(nInterpolationMode, Drawing.Drawing2D.InterpolationMode)
     gm.DrawImage(BmSource, 0, 0, nThumbWidth, nThumbHeight)
+    ' The picture shown before is let go, as are the copy and the Graphics drawn with.
+    If Not picDest.Image Is Nothing Then picDest.Image.Dispose()
     picDest.Image = bm
+    gm.Dispose()
+    BmSource.Dispose()
 
     bm = Nothing
     gm = Nothing
@@ -217,6 +224,7 @@ Public Class Main
   ''' False. The nested call sets the same size, so no further Resize follows.
   ''' </summary>
   Private Sub Original_Size()
+    If Not picPreview.Image Is Nothing Then picPreview.Image.Dispose()
     picPreview.Image = Drawing.Image.FromFile(sImageFile)
     Dim bmTemp As New Bitmap(picPreview.Image)
     ' The 100 pixel margin leaves room for the borders and the menu, e.g. a 640 x 480 image gives
@@ -229,6 +237,7 @@ Public Class Main
     picPreview.Height = bmTemp.Height
     picPreview.Left = 0.5 * (ClientSize.Width - picPreview.Width)
     picPreview.Top = 0.5 * (ClientSize.Height - picPreview.Height)
+    bmTemp.Dispose()
   End Sub
 
   ''' <summary>

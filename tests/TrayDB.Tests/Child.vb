@@ -52,6 +52,11 @@ Public Class Child
         Threading.Thread.Sleep(700)
     End Sub
 
+    Public Shared Sub Resize(ByVal sWindow As String, ByVal nWidth As Integer, ByVal nHeight As Integer)
+        Xdo("windowsize " & sWindow & " " & nWidth & " " & nHeight)
+        Threading.Thread.Sleep(1000)
+    End Sub
+
     Public Shared Sub Press(ByVal sWindow As String, ByVal sKey As String)
         Xdo("windowfocus --sync " & sWindow)
         Xdo("key --window " & sWindow & " " & sKey)

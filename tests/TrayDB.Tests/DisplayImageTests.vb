@@ -28,6 +28,11 @@ Public Class DisplayImageTests
             Dim w As String = Child.Window("red.png .200 x 100.")
             Assert.True(Child.Size(w).Width > 400)
             Assert.Equal(RED, Child.Pixel(w, 3, Child.Size(w).Height \ 2))
+            ' Shrunk to nothing and back, the window draws the picture again.
+            Child.Resize(w, 1, 1)
+            Child.Resize(w, 400, 300)
+            Assert.False(fitted.Ended(1))
+            Assert.Equal(RED, Child.Pixel(w, 3, 150))
         End Using
         Using own As Child = Viewer(sFile, False, sHome)
             Dim w As String = Child.Window("red.png .200 x 100.")

@@ -378,6 +378,23 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub PreviewOfAPictureThatCannotBeReadClosesOnlyItsWindow()
+        Dim sDir As String = Install.Fresh()
+        Using boxes As New Answers
+            Dim frm As TrayDB.frmMain = Install.Start(boxes)
+            For Each bFit As Boolean In {False, True}
+                Dim pict As New TrayDB.frmPicture With {.IMAGE_FILE = Path.Combine(Pictures(sDir), "a.png"), .AUTO_FIT = True}
+                pict.Show()
+                File.WriteAllText(Path.Combine(sDir, "pics", "a.png"), "not a picture")
+                If bFit Then pict.mnuFitWindow.PerformClick() Else pict.mnuOriginalSize.PerformClick()
+                Assert.True(pict.IsDisposed)
+            Next
+            Assert.Equal(2, boxes.Seen.Where(Function(s) s.StartsWith("ERROR: ")).Count)
+            Install.ExitProgram(frm)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ImportAddsRowsForFiles()
         Dim sDir As String = Install.Fresh()
         Dim sPics As String = Pictures(sDir)
