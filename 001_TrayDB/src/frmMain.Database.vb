@@ -65,8 +65,6 @@ Partial Public Class frmMain
                 Exit Function
             End If
 
-            ' Create a BinaryFormatter
-            Dim formatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
             Dim sTmp As Object
             Dim a As Integer
             Dim n As Integer

@@ -69,11 +69,9 @@ Partial Public Class frmMain
 
         Dim frmSchema As frmSchema
         Dim SCHEMA(cboTables.Items.Count - 1)() As String
-        Dim ITEMS() As String
         Dim dt As DataTable
         Dim ex As Exception
         Dim J As Integer
-        Dim I As Integer
         Dim iCnt As Integer
         Dim sObjectName As String
         Dim sTable As String
@@ -184,14 +182,11 @@ Partial Public Class frmMain
         Dim sLookupTables() As String
         Dim LicGen As New ActivateAssembly
         Dim Frm_New_Datagrid As frmDataGrid
-        Dim J As Integer
         Dim iIsLookUp() As Boolean
-        Dim K As Integer
         Dim sCurrProp As String
         Dim idxCnt As Integer
         Dim sCurrLookUpField As String
         Dim FldDispEndPos As Integer
-        Dim FldDispStartPos As Integer
         Dim sLookupTable As String
         Dim sSelectString As String
         Dim I As Integer
@@ -429,8 +424,6 @@ Partial Public Class frmMain
 
         Dim sString As String
         Dim nTemp As Integer
-        Dim Str As String
-        Dim I As Integer
 
         If lstSelectedFields.SelectedIndex = -1 Then
             MessageBox.Show("Please select an item to move.", "WARNING", MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -202,7 +202,7 @@ Partial Public Class frmMain
         ' the selection.
         If Not bNoIdxChange Then                        'continue only if not locked
             bNoIdxChange = True                         'this line caused many headaches!!! see bNoIdxChange in Declarations region
-            Dim bOK As Boolean = bLoadQuery()
+            bLoadQuery()
             bNoIdxChange = False                        'ok to change index after loading query
         End If
         lstQueries.SelectedIndex = nCurrentIndex
@@ -491,7 +491,7 @@ Partial Public Class frmMain
         Dim sAppFq As String = Application.StartupPath & Path.DirectorySeparatorChar & sAppName
         ' A new copy is started from the startup folder and End then stops this process at once,
         ' so no form closing handlers run.
-        Dim p As Process = Process.Start(sAppFq)
+        Process.Start(sAppFq)
         End
     End Sub
 

@@ -11,10 +11,9 @@ Partial Public Class frmMain
 #End Region
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim sZOrderAppPath As String = sAppPath
         ' A trailing separator is added so later joins such as sAppPath & "Databases" form a valid
         ' path.
-        If Not (sZOrderAppPath.EndsWith(Path.DirectorySeparatorChar.ToString)) Then sAppPath &= Path.DirectorySeparatorChar
+        If Not sAppPath.EndsWith(Path.DirectorySeparatorChar.ToString) Then sAppPath &= Path.DirectorySeparatorChar
         Dim sMissing As String
 
         sProductURL = "www.vendor.example/TrayDB.html"
@@ -85,7 +84,7 @@ Partial Public Class frmMain
                 If Me.lstQueries.Items.Count > 0 AndAlso Me.lstQueries.SelectedIndex = -1 Then Me.lstQueries.SelectedIndex = 0
             End If
             ' The result of bLoadQuery is discarded here.
-            If CBool(hshAppSettings.Item("Main_AutoLoadLastQuery")) Then Dim xWhatever As Boolean = bLoadQuery()
+            If CBool(hshAppSettings.Item("Main_AutoLoadLastQuery")) Then bLoadQuery()
         End If
         bClick = False
         Dim sWinLeft As String
@@ -275,13 +274,7 @@ Partial Public Class frmMain
         bClick = True
         If Not (olecn Is Nothing) Then
             If olecn.State And ConnectionState.Open = ConnectionState.Open Then
-                Dim srt As String
-                Dim l1, l2, lX As Integer
                 Try
-                    srt = olecn.ConnectionString
-                    l1 = srt.Length
-                    l2 = sConnectString.Length
-                    lX = CInt(IIf(l1 < l2, l1, l2))
                     Me.Text = "BUSY: Closing connection (" & sShownConnectString() & ")"
                     Application.DoEvents()
                     olecn.Close()

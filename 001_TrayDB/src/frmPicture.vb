@@ -104,7 +104,7 @@ Public Class frmPicture
         Dim fRatioBM As Single
         Dim fRatioFR As Single
         Dim g As Graphics
-        Dim nPos As String
+        Dim nPos As Integer
 
         '---work arround Picturebox memory bug.
         If File.Exists(sImageFile) = True Then

@@ -1251,7 +1251,7 @@ Public Class frmDataGrid
                             ' Otherwise the launcher gets the full path as its argument.
                             If sAttachmentEXE(nCol) Is Nothing = True Or sAttachmentEXE(nCol) = "" Then
                                 Try
-                                    Dim myProcess As Process = Process.Start(sAttachment)
+                                    Process.Start(sAttachment)
                                 Catch ex As Exception
                                     MessageBox.Show(ex.Message, "ERROR (Datagrid1_MouseUp)", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     Exit Sub
@@ -1259,7 +1259,7 @@ Public Class frmDataGrid
 
                             Else
                                 If File.Exists(sAttachmentEXE(nCol)) = True Then
-                                    Dim myProcess As Process = Process.Start(sAttachmentEXE(nCol), sAttachment)
+                                    Process.Start(sAttachmentEXE(nCol), sAttachment)
 
                                 Else
                                     MessageBox.Show("""" & sAttachmentEXE(nCol) & """ not exists!" & vbCrLf & "Please select a valid attachment launcher" & " or clear the attachment launcher.", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -51,10 +51,10 @@ Public Class Main
             Dim bmImage As New Bitmap(picOriginal.Image)
             Dim nWidth As Int32 = bmImage.Width
             Dim nHeight As Int32 = bmImage.Height
-            Dim sLastBlackSlash As String = CStr(sImageFile.LastIndexOf("\"))
+            Dim nLastBackSlash As Int32 = sImageFile.LastIndexOf("\")
 
             ' With no backslash, LastIndexOf gives -1, so the whole path becomes the title.
-            Me.Text = sImageFile.Substring(CInt(CDbl(sLastBlackSlash) + 1)) & " (" & nWidth.ToString & " x " & nHeight.ToString & ")"
+            Me.Text = sImageFile.Substring(nLastBackSlash + 1) & " (" & nWidth.ToString & " x " & nHeight.ToString & ")"
 
             If File.Exists(sConfigFile) Then
                 Dim iostr As StreamReader = New StreamReader(sConfigFile)
@@ -205,9 +205,7 @@ Public Class Main
   ''' ignored by the caller.
   ''' </summary>
   Private Shared Function ParseLine(ByVal oneLine As String) As String()
-    Dim patternSplit As String = "~"
-    Dim RegExpLn As Regex = New Regex(patternSplit)
-    Return RegExpLn.Split(oneLine)
+    Return Regex.Split(oneLine, "~")
   End Function
 
   Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
