@@ -417,7 +417,7 @@ Partial Public Class frmMain
             bClick = False
             hshAppSettings.Item("Main_JetEngineIndex") = cboJetEngines.SelectedIndex
             ' Read back in Form1_Load to reselect the same query at the next start.
-            hshAppSettings.Item("Main_QueryIndex") = CInt(lstQueries.SelectedIndex)
+            hshAppSettings.Item("Main_QueryIndex") = lstQueries.SelectedIndex
             bClick = True
             SaveConfig()
             e.Cancel = False

@@ -32,15 +32,15 @@ Public Class frmSchema
         If sLeft = "" Then
             Me.Left = 0
         Else
-            Me.Left = CInt(Convert.ToInt16(sLeft))
+            Me.Left = Convert.ToInt16(sLeft)
         End If
         If [sTop] = "" Then
             Me.Top = 0
         Else
-            Me.Top = CInt(Convert.ToInt16([sTop]))
+            Me.Top = Convert.ToInt16([sTop])
         End If
-        If sWidth <> "" Then Me.Width = CInt(Convert.ToInt16(sWidth))
-        If sHeight <> "" Then Me.Height = CInt(Convert.ToInt16(sHeight))
+        If sWidth <> "" Then Me.Width = Convert.ToInt16(sWidth)
+        If sHeight <> "" Then Me.Height = Convert.ToInt16(sHeight)
     End Sub
 
     Private Sub trvSchema_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvSchema.AfterSelect

@@ -1567,9 +1567,7 @@ Public Class frmDataGrid
     End Sub
 
     Private Sub mnuClearCurrentColumnName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClearCurrentColumnName.Click
-        Dim n As Int32 = CType(MessageBox.Show("Clear """ & sColumnNames(nCol) & """?", "CLEAR CURRENT COLUMN NAME", MessageBoxButtons.YesNo, MessageBoxIcon.Question), Int32)
-
-        If n = DialogResult.Yes Then
+        If MessageBox.Show("Clear """ & sColumnNames(nCol) & """?", "CLEAR CURRENT COLUMN NAME", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             sColumnNames(nCol) = sColN(nCol)
             TblStyle.GridColumnStyles(nCol).HeaderText = sColumnNames(nCol)
 
@@ -1664,7 +1662,7 @@ Public Class frmDataGrid
             ' Index 0 is "Start of Field"; any other index searches anywhere in the value.
             If cboConditional.SelectedIndex = 0 Then 'start of field
                 If sTmp.ToLower.StartsWith(txtSelectFilter.Text.ToLower) Then
-                    nRow = CType(i, Int32)
+                    nRow = i
                     Datagrid1.CurrentRowIndex = nRow
 
                     If Not IsDBNull(ds.Tables(sPrimaryTable).Rows(nRow).Item(0)) Then Datagrid1.CaptionText = CStr(ds.Tables(sPrimaryTable).Rows(nRow).Item(0))
@@ -1677,7 +1675,7 @@ Public Class frmDataGrid
                 End If
             Else
                 If sTmp.ToLower.IndexOf(txtSelectFilter.Text.ToLower) >= 0 Then
-                    nRow = CType(i, Int32)
+                    nRow = i
                     Datagrid1.CurrentRowIndex = nRow
 
                     If Not IsDBNull(ds.Tables(sPrimaryTable).Rows(nRow).Item(0)) Then Datagrid1.CaptionText = CStr(ds.Tables(sPrimaryTable).Rows(nRow).Item(0))
@@ -1934,13 +1932,13 @@ Public Class frmDataGrid
 
     Private Sub mnuImportUsingDateTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuImportUsingDateTime.Click
 
-        ImportFolders(CByte(2))
+        ImportFolders(2)
 
     End Sub
 
     Private Sub mnuImportUsingFileName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuImportUsingFileName.Click
 
-        ImportFolders(CByte(1))
+        ImportFolders(1)
 
     End Sub
     Private bCancel As Boolean
