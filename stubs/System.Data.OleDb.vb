@@ -144,11 +144,11 @@ Namespace Global.System.Data.OleDb
         ''' <summary>OLE DB type codes: Jet's text is 130 and date 7; SQL Server's varchar is 129 and datetime 135.</summary>
         Private Function TypeCode(ByVal sType As String) As Integer
             sType = sType.ToLower
-            If sType.Contains("char") OrElse sType.Contains("text") Then Return If(bServer, 129, 130)
-            If sType.Contains("date") OrElse sType.Contains("time") Then Return If(bServer, 135, 7)
-            If sType.Contains("bool") OrElse sType = "bit" Then Return 11
-            If sType.Contains("int") Then Return 3
-            Return 5
+            If sType.Contains("char") OrElse sType.Contains("text") Then Return If(bServer, OleDbType.Char, OleDbType.WChar)
+            If sType.Contains("date") OrElse sType.Contains("time") Then Return If(bServer, OleDbType.DBTimeStamp, OleDbType.Date)
+            If sType.Contains("bool") OrElse sType = "bit" Then Return OleDbType.Boolean
+            If sType.Contains("int") Then Return OleDbType.Integer
+            Return OleDbType.Double
         End Function
     End Class
 

@@ -293,8 +293,8 @@ Partial Public Class frmMain
 
     Private Sub cboTables_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cboTables.KeyPress
         'Auto complete a table name in the box given the supplied keystroke
-        If Asc(e.KeyChar) = 8 And (sKeyPress Is Nothing Or sKeyPress = "") Then Exit Sub        'BACKSPACE
-        If Asc(e.KeyChar) = 8 Then                  'user presses a BACKSPACE
+        If e.KeyChar = ControlChars.Back And (sKeyPress Is Nothing Or sKeyPress = "") Then Exit Sub        'BACKSPACE
+        If e.KeyChar = ControlChars.Back Then                  'user presses a BACKSPACE
             sKeyPress = sKeyPress.Remove(sKeyPress.Length - 1, 1)
         Else                                        'user presses a char
             ' sKeyPress accumulates across key presses and is matched as a case-insensitive

@@ -1209,11 +1209,11 @@ Public Class frmDataGrid
                         If nRow <> -1 Then
                             Dim dr As DataRow = ds.Tables(sPrimaryTable).NewRow
                             For n As Int32 = 0 To ds.Tables(sPrimaryTable).Columns.Count - 1
-                                ' Date-typed columns (7 and 135) get today's date and type 11
-                                ' columns get False, so the new row starts with these filled.
-                                If FieldDataType(sField(n)) = 7 Or FieldDataType(sField(n)) = 135 Then
+                                ' Date-typed columns (Date and DBTimeStamp) get today's date and
+                                ' Boolean columns get False, so the new row starts with these filled.
+                                If FieldDataType(sField(n)) = OleDbType.Date Or FieldDataType(sField(n)) = OleDbType.DBTimeStamp Then
                                     dr(n) = Format(Now, "M/d/yyyy")
-                                ElseIf FieldDataType(sField(n)) = 11 Then
+                                ElseIf FieldDataType(sField(n)) = OleDbType.Boolean Then
                                     dr(n) = False
                                 End If
                             Next n
@@ -1273,8 +1273,8 @@ Public Class frmDataGrid
 
                     End If
 
-                    ' Type 11 columns flip on each click, and a null cell becomes True.
-                    If FieldDataType(sField(nCol)) = 11 Then
+                    ' Boolean columns flip on each click, and a null cell becomes True.
+                    If FieldDataType(sField(nCol)) = OleDbType.Boolean Then
                         If IsDBNull(Datagrid1(hti.Row, nCol)) Then
                             Datagrid1(hti.Row, nCol) = True
                         Else
@@ -1613,7 +1613,7 @@ Public Class frmDataGrid
                 ' oda.Update.
                 If mnuAutoFillCurrentDate.Checked Then
                     For i As Int32 = 0 To ds.Tables(sPrimaryTable).Columns.Count - 1
-                        If FieldDataType(sField(i)) = 7 Or FieldDataType(sField(i)) = 135 Then
+                        If FieldDataType(sField(i)) = OleDbType.Date Or FieldDataType(sField(i)) = OleDbType.DBTimeStamp Then
                             dr(i) = Now
                         End If
 
@@ -1892,7 +1892,7 @@ Public Class frmDataGrid
                     ds.Tables(sPrimaryTable).Rows.Add(dr)
                     If mnuAutoFillCurrentDate.Checked Then
                         For i As Int32 = 0 To ds.Tables(sPrimaryTable).Columns.Count - 1
-                            If FieldDataType(sField(i)) = 7 Or FieldDataType(sField(i)) = 135 Then
+                            If FieldDataType(sField(i)) = OleDbType.Date Or FieldDataType(sField(i)) = OleDbType.DBTimeStamp Then
                                 dr(i) = Now
                             End If
 

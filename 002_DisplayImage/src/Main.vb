@@ -79,21 +79,21 @@ Public Class Main
             nInterpolationMode = CType(hshAppSettings("DisplayImage_InterpolationMode"), Int32)
 
             Select Case nInterpolationMode
-                Case 4
+                Case Drawing2D.InterpolationMode.Bicubic
                     MenuItem5.Checked = True
-                Case 3
+                Case Drawing2D.InterpolationMode.Bilinear
                     MenuItem6.Checked = True
-                Case 0
+                Case Drawing2D.InterpolationMode.Default
                     MenuItem7.Checked = True
-                Case 2
+                Case Drawing2D.InterpolationMode.High
                     MenuItem8.Checked = True
-                Case 7
+                Case Drawing2D.InterpolationMode.HighQualityBicubic
                     MenuItem9.Checked = True
-                Case 6
+                Case Drawing2D.InterpolationMode.HighQualityBilinear
                     MenuItem10.Checked = True
-                Case 1
+                Case Drawing2D.InterpolationMode.Low
                     MenuItem12.Checked = True
-                Case 5
+                Case Drawing2D.InterpolationMode.NearestNeighbor
                     MenuItem13.Checked = True
             End Select
             Dim sLeft As String = CType(hshAppSettings("DisplayImage_WindowsLeft"), String)
@@ -329,49 +329,49 @@ Public Class Main
   ''' The mode is set before redrawing so the new picture uses it.
   ''' </summary>
   Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
-    nInterpolationMode = 4 ' Bicubic
+    nInterpolationMode = Drawing2D.InterpolationMode.Bicubic
     Display_Image()
     CheckUnCheckMenus(5)
   End Sub
 
   Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
-    nInterpolationMode = 3 ' Bilinear
+    nInterpolationMode = Drawing2D.InterpolationMode.Bilinear
     Display_Image()
     CheckUnCheckMenus(6)
   End Sub
 
   Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
-    nInterpolationMode = 0 ' Default
+    nInterpolationMode = Drawing2D.InterpolationMode.Default
     Display_Image()
     CheckUnCheckMenus(7)
   End Sub
 
   Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
-    nInterpolationMode = 2 ' High
+    nInterpolationMode = Drawing2D.InterpolationMode.High
     Display_Image()
     CheckUnCheckMenus(8)
   End Sub
 
   Private Sub MenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem9.Click
-    nInterpolationMode = 7 ' HighQualityBicubic
+    nInterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
     Display_Image()
     CheckUnCheckMenus(9)
   End Sub
 
   Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
-    nInterpolationMode = 6 ' HighQualityBilinear
+    nInterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
     Display_Image()
     CheckUnCheckMenus(10)
   End Sub
 
   Private Sub MenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem12.Click
-    nInterpolationMode = 1 ' Low
+    nInterpolationMode = Drawing2D.InterpolationMode.Low
     Display_Image()
     CheckUnCheckMenus(12)
   End Sub
 
   Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
-    nInterpolationMode = 5 ' NearestNeighbor
+    nInterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
     Display_Image()
     CheckUnCheckMenus(13)
   End Sub
