@@ -29,24 +29,24 @@ Partial Public Class frmMain
             Exit Function
 
         Else
-            sSelectedFields = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstQueries.Items(lstQueries.SelectedIndex) & ".sql"
+            sQueryFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & lstQueries.Items(lstQueries.SelectedIndex) & ".sql"
         End If
 
-        If File.Exists(sSelectedFields) Then
+        If File.Exists(sQueryFile) Then
 
             'If the file indexed from the listbox exists then open the file
             'here we are by-passing the try/catch if the process cannot
             'access a file. In which case, when it encounters this type
             'of error, it closes the file being accessed and opens it again
             Try
-                fs = New FileStream(sSelectedFields, FileMode.Open)
+                fs = New FileStream(sQueryFile, FileMode.Open)
 
             Catch ex As Exception
                 ' The retry matches on message text, so it only triggers when the framework
                 ' message begins with this wording.
                 If ex.Message.StartsWith("The process cannot access the file") Then
                     If Not fs Is Nothing Then fs.Close()
-                    fs = New FileStream(sSelectedFields, FileMode.Open)
+                    fs = New FileStream(sQueryFile, FileMode.Open)
 
                 Else
                     MessageBox.Show(ex.Message, "ERROR #2 (LoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -57,7 +57,7 @@ Partial Public Class frmMain
 
             ' An empty file is rejected before any line is read.
             If fs.Length = 0 Then
-                MessageBox.Show(sSelectedFields, "EMPTY QUERY FILE! (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(sQueryFile, "EMPTY QUERY FILE! (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 fs.Close()
                 fs = Nothing
@@ -160,9 +160,9 @@ Partial Public Class frmMain
                     fs.Close()
                     fs = Nothing
                     If cboJetEngines.SelectedIndex < 2 Then
-                        MessageBox.Show(sSelectedFields, "ERROR #3 (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(sQueryFile, "ERROR #3 (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Else
-                        MessageBox.Show(sSelectedFields & vbCrLf & vbCrLf & hshAppSettings("Main_DBFile"), "ERROR #3 (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        MessageBox.Show(sQueryFile & vbCrLf & vbCrLf & hshAppSettings("Main_DBFile"), "ERROR #3 (bLoadQuery)", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End If
 
                     Exit Function
@@ -685,7 +685,7 @@ Partial Public Class frmMain
     Private Sub MenuItem2_Click(ByVal sender As Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctmnuExit.Click
+    Private Sub ctmnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctmnuExit.Click
         ' TRUECLOSED is set before Close() so it is already True while the form closes.
         TRUECLOSED = True
         Close()

@@ -79,7 +79,7 @@ Partial Public Class frmMain
         Dim sFieldToDisplay As String
         Dim sNewObjectName As String
         Dim sTempObjectName As String
-        Dim lPeriodPos As Integer
+        Dim lArrowPos As Integer
 
         Try
 
@@ -121,11 +121,11 @@ Partial Public Class frmMain
                 ' // // Alter the current text so the ID column is replaced by the table name and display field from the user's input
                 sObjectName = lstSelectedFields.Items(lstSelectedFields.SelectedIndex)
 
-                lPeriodPos = sObjectName.IndexOf("->")
+                lArrowPos = sObjectName.IndexOf("->")
 
                 ' // If one already exists, don't concatenate another one
-                If lPeriodPos > 0 Then
-                    sTempObjectName = sObjectName.Substring(0, lPeriodPos - 1) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
+                If lArrowPos > 0 Then
+                    sTempObjectName = sObjectName.Substring(0, lArrowPos - 1) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
                     sNewObjectName = sTempObjectName
                 Else
                     sNewObjectName = lstSelectedFields.Items(lstSelectedFields.SelectedIndex) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
@@ -191,7 +191,7 @@ Partial Public Class frmMain
         Dim sSelectString As String
         Dim I As Integer
         Dim PrimaryKeyIndex As Integer
-        Dim iSortField As String
+        Dim sSortField As String
 
         ' Activate license to use the FS_DataGrid class
         LicGen.LicenseeName = "Sample Licensee"
@@ -273,9 +273,9 @@ Partial Public Class frmMain
             Frm_New_Datagrid.FILTER = "N"
         End If
 
-        iSortField = lstSelectedFields.Items(0)
-        If iSortField.IndexOf("->") > 0 Then
-            Frm_New_Datagrid.SORT_FIELD = iSortField.Substring(0, iSortField.IndexOf("->") - 1)
+        sSortField = lstSelectedFields.Items(0)
+        If sSortField.IndexOf("->") > 0 Then
+            Frm_New_Datagrid.SORT_FIELD = sSortField.Substring(0, sSortField.IndexOf("->") - 1)
             Frm_New_Datagrid.Datagrid1.AllowSorting = False
         Else
             Frm_New_Datagrid.SORT_FIELD = lstSelectedFields.Items(0)
@@ -679,7 +679,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub chkQueryCriteria_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkUseFilter.CheckedChanged
+    Private Sub chkUseFilter_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkUseFilter.CheckedChanged
 
         If chkUseFilter.Checked Then
             LoadFieldsToFilter()

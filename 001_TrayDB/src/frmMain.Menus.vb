@@ -99,7 +99,7 @@ Partial Public Class frmMain
     Private Sub mnuAutoLoadLastQuery_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctmnuAbout.Click
+    Private Sub ctmnuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ctmnuAbout.Click
         About()
     End Sub
 

@@ -10,7 +10,7 @@ Partial Public Class frmMain
 #Region "Class-level Variables"
 #End Region
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' A trailing separator is added so later joins such as sAppPath & "Databases" form a valid
         ' path.
         If Not sAppPath.EndsWith(Path.DirectorySeparatorChar.ToString) Then sAppPath &= Path.DirectorySeparatorChar
@@ -248,7 +248,7 @@ Partial Public Class frmMain
         bNested = False
     End Sub
     Private Function bOpenDB(Optional ByVal sDB As String = Nothing) As Boolean
-        ' Engine indexes follow the order of the list built in Form1_Load: 0 and 1 are SQL Server,
+        ' Engine indexes follow the order of the list built in frmMain_Load: 0 and 1 are SQL Server,
         ' 2 is Access, and Access needs a file path, so without one this returns False.
         If (cboJetEngines.SelectedIndex > 1) And (sDB Is Nothing) Then Exit Function
         Me.Cursor = Cursors.WaitCursor
@@ -371,7 +371,7 @@ Partial Public Class frmMain
     Private Function sShownConnectString() As String
         Return Replace(sConnectString, ";PWD=" & txtPassword.Text, ";PWD=*****")
     End Function
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Me.Visible = False
         ' Unless TRUECLOSED is set, closing is cancelled and the window is only hidden, leaving
         ' the tray icon.
@@ -416,7 +416,7 @@ Partial Public Class frmMain
             hshAppSettings.Item("Main_WindowsHeight") = Me.Height
             bClick = False
             hshAppSettings.Item("Main_JetEngineIndex") = cboJetEngines.SelectedIndex
-            ' Read back in Form1_Load to reselect the same query at the next start.
+            ' Read back in frmMain_Load to reselect the same query at the next start.
             hshAppSettings.Item("Main_QueryIndex") = lstQueries.SelectedIndex
             bClick = True
             SaveConfig()

@@ -119,7 +119,7 @@ Public Class frmSchema
         Me.Close()
     End Sub
 
-    Private Sub btbCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         bCancelflag = True
         Me.Close()
     End Sub

@@ -1164,7 +1164,7 @@ Public Class frmDataGrid
 
     End Sub
 
-    Private Sub mnuHideIDField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHideSortField.Click
+    Private Sub mnuHideSortField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHideSortField.Click
         mnuHideSortField.Checked = Not mnuHideSortField.Checked
         hshAppSettings("DataGrid_HideSortField") = mnuHideSortField.Checked
         bRestartGrid = True

@@ -35,7 +35,7 @@ Public Module modGeneral
     Public bPreviewSQL As Boolean
 
     ' The grid settings a saved query carries.
-    Public sSelectedFields As String
+    Public sQueryFile As String
     Public nDataGridWindowsLeft As Integer
     Public nDataGridWindowsTop As Integer
     Public nDataGridWindowsWidth As Integer

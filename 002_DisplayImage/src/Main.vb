@@ -21,7 +21,7 @@ Public Class Main
 
   End Sub
 
-  Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         sConfigFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\DisplayImage.cfg"
         Dim Args() As String = Environment.GetCommandLineArgs
 
@@ -117,7 +117,7 @@ Public Class Main
         Display_Image()
   End Sub
 
-  Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+  Private Sub Main_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Save Settings
 
         hshAppSettings("DisplayImage_WindowsLeft") = Me.Left
@@ -149,7 +149,7 @@ Public Class Main
 
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub Main_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         If Not bResize Then Return
         ' The fit branch recomputes this size. The original-size branch replaces it.
         picPreview.Width = Me.Width
