@@ -450,7 +450,7 @@ Partial Public Class frmMain
         '******************************************************************************
 
         ' Retrieve information on the fields.
-        Dim dt As New DataTable
+        Dim dt As DataTable
         Dim sColumnName As String = ""
         Dim olecmd As New OleDbCommand
         ' Create a SQL command to query information for every table based on olecn.

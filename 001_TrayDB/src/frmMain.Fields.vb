@@ -78,7 +78,6 @@ Partial Public Class frmMain
         Dim sField As String
         Dim sFieldToDisplay As String
         Dim sNewObjectName As String
-        Dim sTempObjectName As String
         Dim lArrowPos As Integer
 
         Try
@@ -125,8 +124,7 @@ Partial Public Class frmMain
 
                 ' // If one already exists, don't concatenate another one
                 If lArrowPos > 0 Then
-                    sTempObjectName = sObjectName.Substring(0, lArrowPos - 1) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
-                    sNewObjectName = sTempObjectName
+                    sNewObjectName = sObjectName.Substring(0, lArrowPos - 1) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
                 Else
                     sNewObjectName = lstSelectedFields.Items(lstSelectedFields.SelectedIndex) & " -> [" & sTable & "]." & sField & ".{" & sFieldToDisplay & "}"
                 End If

@@ -764,7 +764,6 @@ Public Class frmDataGrid
                             Dim mtd As MethodInfo = Me.Datagrid1.GetType().GetMethod("get_DataGridRows", BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy)
                             oDataGridNeRow = CType(mtd.Invoke(Datagrid1, Nothing), System.Array)
 
-                            oAL = New ArrayList
                             For Each oRow As Object In oDataGridNeRow
                                 If oRow.ToString.EndsWith("DataGridRelationshipRow") = True Then
                                     oAL.Add(oRow)
@@ -1757,8 +1756,7 @@ Public Class frmDataGrid
                                 ToolTip1.Active = False
                             End If
                         End If
-                        Dim sToolTip As String = ""
-                        sToolTip = Datagrid1(HitTestResult.Row, nColToolTipFld).ToString
+                        Dim sToolTip As String = Datagrid1(HitTestResult.Row, nColToolTipFld).ToString
                         If sToolTip <> "" Then
                             ToolTip1.SetToolTip(Datagrid1, sToolTip)
                             ToolTip1.Active = True
