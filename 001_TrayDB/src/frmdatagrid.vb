@@ -754,7 +754,7 @@ Public Class frmDataGrid
 
 
                             Dim prop As PropertyInfo
-                            Dim oDataGridNeRow As System.Array
+                            Dim oDataGridRows As System.Array
 
                             Dim oAL As New ArrayList
                             ' The DataGrid exposes no public row height, so its non-public
@@ -762,9 +762,9 @@ Public Class frmDataGrid
                             ' DataGridRelationshipRow supplies the height, and oAL(0) requires at
                             ' least one such row.
                             Dim mtd As MethodInfo = Me.Datagrid1.GetType().GetMethod("get_DataGridRows", BindingFlags.IgnoreCase Or BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.FlattenHierarchy)
-                            oDataGridNeRow = CType(mtd.Invoke(Datagrid1, Nothing), System.Array)
+                            oDataGridRows = CType(mtd.Invoke(Datagrid1, Nothing), System.Array)
 
-                            For Each oRow As Object In oDataGridNeRow
+                            For Each oRow As Object In oDataGridRows
                                 If oRow.ToString.EndsWith("DataGridRelationshipRow") = True Then
                                     oAL.Add(oRow)
                                 End If
