@@ -6,7 +6,7 @@
 ''' </summary>
 Public Module Install
 
-    Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../001_TrayDB/src/bin/Debug/net48/"))
+    Public ReadOnly ProgramFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../TrayDB/src/bin/Debug/net48/"))
 
     Public Function Fresh() As String
         Dim sDir As String = Path.Combine(Path.GetTempPath, "traydb-" & Guid.NewGuid.ToString("N"))
