@@ -415,7 +415,7 @@ Partial Public Class frmMain
         aList = New ArrayList
         arrFi = di.GetFiles("*.sql")
         For Each fi As FileInfo In arrFi
-            sDirFQ = di.FullName & "\\" & fi.Name
+            sDirFQ = di.FullName & "\" & fi.Name
             fs = New FileStream(sDirFQ, FileMode.Open)
             FsrFs = New StreamReader(fs)
             sLine = FsrFs.ReadLine
@@ -455,7 +455,7 @@ Partial Public Class frmMain
         'go to the sql query path and get all sql query files
         di = New DirectoryInfo(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData))
         aList = New ArrayList
-        sDirFQ = di.FullName + "\\" + lstQueries.Items(lstQueries.SelectedIndex) + ".sql"
+        sDirFQ = di.FullName + "\" + lstQueries.Items(lstQueries.SelectedIndex) + ".sql"
         ' A missing file stops here, before any stream is opened.
         If Not File.Exists(sDirFQ) Then MessageBox.Show("""" & sDirFQ & """ does not exist", "ERROR", MessageBoxButtons.OK) : Exit Sub
 
